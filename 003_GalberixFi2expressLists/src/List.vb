@@ -56,9 +56,7 @@ Public Class List
     Public Shared Function CodeExistsInList(ByVal code As String, ByVal listId As String, Optional ByVal stringComparison As StringComparison = StringComparison.OrdinalIgnoreCase) As Boolean
         Dim li As Listitem
         Dim listitemFound As Boolean = False
-        ' listId goes to the path/URI overload, so it must be an absolute URI or absolute path.
-        ' The list is fetched again on every call, without the Classlist or Valuelist cache.
-        Dim loadedList As List = List.Load(listId)
+        Dim loadedList As List = Classlist.Load(listId)
         ' A list with no items gives False; the first match ends the search.
         For Each li In loadedList.Validationlist.Listitems
             listitemFound = SearchListitems(code, li, stringComparison)
@@ -76,7 +74,8 @@ Public Class List
     Private Shared Function SearchListitems(ByVal code As String, ByRef li As Listitem, ByVal stringComparison As StringComparison) As Boolean
         ' An item is compared before its children, so the search runs in pre-order, in collection
         ' order.
-        If li.Value.Equals(code, stringComparison) Then Return True
+        ' A group item has no value: only its children hold codes.
+        If li.Value IsNot Nothing AndAlso li.Value.Equals(code, stringComparison) Then Return True
         Dim listitemFound As Boolean = False
         For Each childItem As Listitem In li.Listitems
             listitemFound = SearchListitems(code, childItem, stringComparison)
@@ -173,7 +172,7 @@ Public Class List
             xd.InsertBefore(xp, xd.DocumentElement)
         End If
         ' Adds the schema reference only when the root has no attribute with exactly this name.
-        If xd.DocumentElement.Attributes.Item("noNamespaceSchemaLocation") Is Nothing Then
+        If xd.DocumentElement.Attributes("noNamespaceSchemaLocation") Is Nothing Then
             Dim xa As XmlAttribute = xd.CreateAttribute("noNamespaceSchemaLocation", "http://www.w3.org/2001/XMLSchema-instance")
             xa.Value = "http://www.fi2.se/schemas/1.22/fi2validationlist_002.xsd"
             xd.DocumentElement.Attributes.Append(xa)
@@ -215,8 +214,8 @@ Public Class List
         ' throws ArgumentException.
         Dim folderAddress As String = ""
         Select Case type
-            Case ListType.Classlist : folderAddress = "http://www.fi2.se/classlist/"
-            Case ListType.Valuelist : folderAddress = "http://www.fi2.se/valuelist/"
+            Case ListType.Classlist : folderAddress = My.Settings.ClasslistAddress
+            Case ListType.Valuelist : folderAddress = My.Settings.ValuelistAddress
         End Select
         Return Load(listId, folderAddress)
     End Function

@@ -39,6 +39,30 @@ Namespace My
                 Return defaultInstance
             End Get
         End Property
+
+        <Global.System.Configuration.UserScopedSettingAttribute(), _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(), _
+         Global.System.Configuration.DefaultSettingValueAttribute("http://www.fi2.se/classlist/")> _
+        Public Property ClasslistAddress() As String
+            Get
+                Return CType(Me("ClasslistAddress"), String)
+            End Get
+            Set(ByVal value As String)
+                Me("ClasslistAddress") = value
+            End Set
+        End Property
+
+        <Global.System.Configuration.UserScopedSettingAttribute(), _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(), _
+         Global.System.Configuration.DefaultSettingValueAttribute("http://www.fi2.se/valuelist/")> _
+        Public Property ValuelistAddress() As String
+            Get
+                Return CType(Me("ValuelistAddress"), String)
+            End Get
+            Set(ByVal value As String)
+                Me("ValuelistAddress") = value
+            End Set
+        End Property
     End Class
 End Namespace
 
