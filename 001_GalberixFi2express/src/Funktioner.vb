@@ -62,8 +62,8 @@ Public Class Funktioner
         Dim objAttribs As Object() = Nothing
 
         ' Only the last step selects the target type, e.g.
-        ' "F2XDOC/Fi2FastigObj/LPLikformighetsomrade" gives "LPLikformighetsomrade".
-        Dim xpathPart As String = xpath.Split("/"c)(xpath.Split("/"c).Length - 1)
+        ' "F2XDOC/Fi2FastigObj/LPLikformighetsomrade[fi2lplikf_code=3]" gives "LPLikformighetsomrade".
+        Dim xpathPart As String = xpath.Split("/"c)(xpath.Split("/"c).Length - 1).Split("["c)(0)
         ' The root is named after that step so the serializer accepts each matched node as its
         ' document root.
         Dim xrAtt As New Serialization.XmlRootAttribute(xpathPart)
@@ -87,7 +87,6 @@ Public Class Funktioner
         If type Is Nothing Then Return result
 
         Dim serializer As New XmlSerializer(type, xrAtt)
-        Dim rootReader As New XmlNodeReader(nodeList(0))
         For Each node As XmlNode In nodeList
             Dim object2Add = serializer.Deserialize(New XmlNodeReader(node))
             result.Add(object2Add)

@@ -64,7 +64,6 @@ Public Class Polygon
             Dim xmlDoc As New System.Xml.XmlDocument
             xmlDoc.LoadXml(xml)
             Me.fi2docElement = xmlDoc.DocumentElement
-            reader.ReadToNextSibling(xmlDoc.DocumentElement.Name)
         Else
             MyBase.ReadXml(reader)
         End If

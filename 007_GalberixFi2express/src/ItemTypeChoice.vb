@@ -103,11 +103,7 @@ Public Enum ItemTypeChoice As Integer
 
     fi2user = 45
 
-    ''' <summary>
-    ''' This member sits out of alphabetical order yet keeps 46. New members go after 47 so no
-    ''' stored number shifts.
-    ''' </summary>
-    valueunit = 46
+    fi2valueunit = 46
 
     fi2vision = 47
 End Enum
