@@ -29,10 +29,12 @@ Public Class ListsTests
     End Sub
 
     <Fact>
-    Public Sub CodeExistsInList_LooksBelowGroupsByListId()
+    Public Sub CodeExistsInListAndValidateClasslistCode_LookBelowGroupsByListId()
         UseLocalClasslists()
         Assert.True(List.CodeExistsInList("b02", "CX001_002_002"))
         Assert.False(List.CodeExistsInList("B03", "CX001_002_002"))
+        Dim lines = Galberix.Fi2express.Funktioner.ValidateClasslistCode(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Data", "Fi2Classes.xml"), "//fi2space", "fi2space_class")
+        Assert.Equal({"R1 - B02 - OK", "R2 - X9 - Fel"}, lines)
     End Sub
 
     <Fact>
