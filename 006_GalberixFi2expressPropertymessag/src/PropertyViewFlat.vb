@@ -8,11 +8,10 @@ Partial Public Class PropertyViewFlat
     Private mGuid As String
     Private mId As String
     ''' <summary>
-    ''' Usage here shadows View.Usage. View.ReadXml and View.WriteXml use the base field, not
-    ''' this one.
+    ''' Usage here shadows View.Usage. ReadXml and WriteXml below use these fields, not the base ones.
     ''' </summary>
     Private mUsage As String
-    Private mPropertyViewItems As ItemIdentificationCollection
+    Private mPropertyViewItems As New ItemIdentificationCollection
 
     <XmlAttribute("guid")> _
     Public Property Guid() As String
@@ -57,5 +56,31 @@ Partial Public Class PropertyViewFlat
             mPropertyViewItems = CType(NewValue, ItemIdentificationCollection)
         End Set
     End Property
+
+    Public Overrides Sub ReadXml(ByVal reader As System.Xml.XmlReader)
+        mGuid = reader("guid")
+        mId = reader("id")
+        mUsage = reader("usage")
+        Dim isEmpty = reader.IsEmptyElement
+        reader.Read()
+        If isEmpty Then Return
+        While reader.MoveToContent = Xml.XmlNodeType.Element AndAlso reader.LocalName = "fi2propertyviewitem"
+            Dim item As New ItemIdentification
+            item.ReadXml(reader)
+            mPropertyViewItems.Add(item)
+        End While
+        reader.Read()
+    End Sub
+
+    Public Overrides Sub WriteXml(ByVal writer As System.Xml.XmlWriter)
+        Extra.WriteOptionalAttribute(writer, "guid", mGuid)
+        Extra.WriteOptionalAttribute(writer, "id", mId)
+        Extra.WriteOptionalAttribute(writer, "usage", mUsage)
+        For Each item In mPropertyViewItems
+            writer.WriteStartElement("fi2propertyviewitem")
+            item.WriteXml(writer)
+            writer.WriteEndElement()
+        Next
+    End Sub
 
 End Class

@@ -107,14 +107,17 @@ Public Class AppareaItem
         Me.usageField = reader("usage")
         Me.ownerField = reader("owner")
         Me.originField = reader("origin")
-        ' Moves to the first child. If that child is not fi2apparea_data, Data stays Nothing.
-        reader.Read()
-        If reader.LocalName = "fi2apparea_data" Then
-            ' ReadInnerXml returns the child markup as text and leaves the reader after the
-            ' fi2apparea_data end tag.
-            Me.fi2apparea_dataField = reader.ReadInnerXml
+        If Not reader.IsEmptyElement Then
+            ' Moves to the first child. If that child is not fi2apparea_data, Data stays Nothing.
+            reader.Read()
+            If reader.MoveToContent = Xml.XmlNodeType.Element AndAlso reader.LocalName = "fi2apparea_data" Then
+                ' ReadInnerXml returns the child markup as text and leaves the reader after the
+                ' fi2apparea_data end tag.
+                Me.fi2apparea_dataField = reader.ReadInnerXml
+            End If
+            reader.MoveToContent()
         End If
-        ' One more Read moves past the node that follows the data element.
+        ' Moves past the end tag, or past the element itself when it is empty.
         reader.Read()
     End Sub
 
@@ -125,6 +128,7 @@ Public Class AppareaItem
         With writer
             Extra.WriteOptionalAttribute(writer, "id", Me.idField)
             Extra.WriteOptionalAttribute(writer, "usage", Me.usageField)
+            Extra.WriteOptionalAttribute(writer, "owner", Me.ownerField)
             Extra.WriteOptionalAttribute(writer, "origin", Me.originField)
             If Me.fi2apparea_dataField IsNot Nothing Then
                 writer.WriteStartElement("fi2apparea_data")
@@ -220,10 +224,7 @@ Partial Public Class ViewItem
     <EditorBrowsable(EditorBrowsableState.Never)> _
     Public Overridable Sub ReadXml(ByVal reader As System.Xml.XmlReader) Implements System.Xml.Serialization.IXmlSerializable.ReadXml
 
-        ' Reads id from the node the reader is on, overwriting any IdAttribute the caller
-        ' assigned before ReadXml.
-        Me.IdAttribute = reader("id")
-
+        ' The caller has set IdAttribute from the wrapper element.
         ' A fresh identification on each read, so nothing from an earlier read remains.
         mIdentification = New ItemIdentification
         mIdentification.ReadXml(reader)
@@ -310,9 +311,8 @@ Partial Public Class ViewId
     Public Sub ReadXml(ByVal reader As System.Xml.XmlReader) Implements System.Xml.Serialization.IXmlSerializable.ReadXml
         Me.fi2viewnameField = reader("fi2viewname")
         Me.usageField = reader("usage")
-        ' ReadContentAsString joins text up to the next markup, so the reader has to be off
-        ' the start tag already.
-        Me.valueField = reader.ReadContentAsString
+        ' Reads the text and moves past the fi2viewid end tag.
+        Me.valueField = reader.ReadElementContentAsString
     End Sub
 
     ''' <summary>
@@ -537,6 +537,8 @@ Partial Public Class ItemIdentification
     ''' </summary>
     Public Sub ReadXml(ByVal reader As System.Xml.XmlReader) Implements System.Xml.Serialization.IXmlSerializable.ReadXml
         With reader
+            ' Skips whitespace before the identification's start tag.
+            .MoveToContent()
             Me.idField = reader("id")
             Me.usageField = reader("usage")
             ' Attributes come first because Read leaves the start element.
@@ -552,7 +554,6 @@ Partial Public Class ItemIdentification
                 fi2itemclassField = New [Class]
                 fi2itemclassField.ReadXml(reader)
             End If
-            .Read()
             ' fi2itemid is required. ReadElementString throws XmlException if the next content
             ' element has another name.
             Me.fi2itemidField = .ReadElementString("fi2itemid")
@@ -570,13 +571,9 @@ Partial Public Class ItemIdentification
 
             'skip two element the start- and end tag of viewid
             While .MoveToContent = Xml.XmlNodeType.Element And .LocalName = "fi2viewid"
-                ' Steps inside fi2viewid so ViewId.ReadXml starts on its content.
-                .Read()
                 Dim viewid As New ViewId
                 viewid.ReadXml(reader)
                 fi2viewidField.Add(viewid)
-                ' Moves past the fi2viewid end tag.
-                .Read()
             End While
             ' Consumes the node closing the identification, so the caller continues after it.
             .Read()
@@ -643,8 +640,7 @@ Partial Public Class UntypedViewItem
 
 #Region "Methods"
     ''' <summary>
-    ''' Unlike ViewItem.ReadXml, this keeps the IdAttribute set by the caller and always reads
-    ''' nested items.
+    ''' Unlike ViewItem.ReadXml, this always reads nested items.
     ''' </summary>
     <EditorBrowsable(EditorBrowsableState.Never)> _
     Public Overrides Sub ReadXml(ByVal reader As System.Xml.XmlReader)

@@ -60,19 +60,22 @@ Public Class View
     End Function
 
     <EditorBrowsable(EditorBrowsableState.Never)> _
-    Public Sub ReadXml(ByVal reader As System.Xml.XmlReader) Implements System.Xml.Serialization.IXmlSerializable.ReadXml
+    Public Overridable Sub ReadXml(ByVal reader As System.Xml.XmlReader) Implements System.Xml.Serialization.IXmlSerializable.ReadXml
         ' Attributes are read before Read leaves the view's start tag.
         IdAttribute = reader("id")
         mUsage = reader("usage")
 
+        Dim isEmpty = reader.IsEmptyElement
         reader.Read()
+        ' An empty view has no end tag.
+        If isEmpty Then Return
         Extra.ReadViewItemCollection(reader, Me.ViewItems)
         ' Consumes the node closing the view after its items.
         reader.Read()
     End Sub
 
     <EditorBrowsable(EditorBrowsableState.Never)> _
-    Public Sub WriteXml(ByVal writer As System.Xml.XmlWriter) Implements System.Xml.Serialization.IXmlSerializable.WriteXml
+    Public Overridable Sub WriteXml(ByVal writer As System.Xml.XmlWriter) Implements System.Xml.Serialization.IXmlSerializable.WriteXml
         ' Number is not written. It comes from the concrete view class that is created.
         Extra.WriteOptionalAttribute(writer, "id", Me.IdAttribute)
         Extra.WriteOptionalAttribute(writer, "usage", mUsage)
