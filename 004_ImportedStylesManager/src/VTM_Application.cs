@@ -53,9 +53,7 @@ namespace Imported_Styles_Manager
             if (!gs1.CutForegroundPatternColor.Equals(Color.InvalidColorValue))
             {
                 Color color = gs1.CutForegroundPatternColor;
-                // The parts are written as red, blue, green in that order, so for example 255, 0,
-                // 128 shows blue as 0 and green as 128.
-                colorstring1 = color.Red.ToString() + ", " + color.Blue.ToString() + ", " + color.Green.ToString();
+                colorstring1 = color.Red.ToString() + ", " + color.Green.ToString() + ", " + color.Blue.ToString();
                 message2 = message2 + "\n" + linkdoc.PathName + "\n" + colorstring1;
             }
 
@@ -63,7 +61,7 @@ namespace Imported_Styles_Manager
             if (!gs2.CutForegroundPatternColor.Equals(Color.InvalidColorValue))
             {
                 Color color2 = gs2.CutForegroundPatternColor;
-                colorstring2 = color2.Red.ToString() + ", " + color2.Blue.ToString() + ", " + color2.Green.ToString();
+                colorstring2 = color2.Red.ToString() + ", " + color2.Green.ToString() + ", " + color2.Blue.ToString();
                 message2 = message2 + "\n" + doc.PathName + "\n" + colorstring2;
             }
 

@@ -765,10 +765,8 @@ namespace Imported_Styles_Manager.Model
                                 if (object_style_settings.LinePattern != null && object_style_settings.LinePattern != "<Varies>" && object_style_settings.LinePattern != "")
                                 {
                                     // Pattern names are resolved through the combo list, whose
-                                    // first entry is the solid pattern; a name not found in that
-                                    // list, such as "<Unknown>", makes FirstOrDefault return null
-                                    // and .Id throws.
-                                    var pattern = linepatterns.FirstOrDefault(x => x.Name == object_style_settings.LinePattern).Id;
+                                    // first entry is the solid pattern.
+                                    var pattern = linepatterns.FirstOrDefault(x => x.Name == object_style_settings.LinePattern)?.Id ?? ElementId.InvalidElementId;
 
                                     // An invalid id falls back to the solid pattern, not to
                                     // leaving the pattern unchanged.
@@ -783,9 +781,7 @@ namespace Imported_Styles_Manager.Model
                                 }
                                 if (object_style_settings.Material != null && object_style_settings.Material != "<Varies>" && object_style_settings.Material != "")
                                 {
-                                    // "None" or a material name not in the combo list gives a null
-                                    // item here, so the .Id access throws.
-                                    var material = (doc.GetElement(materials.FirstOrDefault(x => x.Name == object_style_settings.Material).Id) as Autodesk.Revit.DB.Material);
+                                    var material = (doc.GetElement(materials.FirstOrDefault(x => x.Name == object_style_settings.Material)?.Id ?? ElementId.InvalidElementId) as Autodesk.Revit.DB.Material);
                                     category.Material = material;
                                 }
                             }
@@ -833,6 +829,9 @@ namespace Imported_Styles_Manager.Model
 
         public void button_apply()
         {
+            // Edits made in the grid reach the current mode's store, which apply reads.
+            save_then_refresh();
+
             if (this.selectedmodeindex == 0)
             {
                 button_apply_object_styles();
@@ -888,7 +887,7 @@ namespace Imported_Styles_Manager.Model
                             }
                             if (cad_style.ActiveViewStyle.LinePattern != null && cad_style.ActiveViewStyle.LinePattern != "<Varies>" && cad_style.ActiveViewStyle.LinePattern != "")
                             {
-                                var pattern = linepatterns.FirstOrDefault(x => x.Name == cad_style.ActiveViewStyle.LinePattern).Id;
+                                var pattern = linepatterns.FirstOrDefault(x => x.Name == cad_style.ActiveViewStyle.LinePattern)?.Id ?? ElementId.InvalidElementId;
 
                                 if (pattern != ElementId.InvalidElementId)
                                 {
@@ -990,17 +989,20 @@ namespace Imported_Styles_Manager.Model
                         GfxSetting updatedstyle = new GfxSetting();
 
                         // Make the Color Conversions and Setup the Render Settings for Revit
-                        var colors = imported_style.LineColor.Split(',');
-                        updatedstyle.RevitLineColor = new Autodesk.Revit.DB.Color(byte.Parse(colors[0]), byte.Parse(colors[1]), byte.Parse(colors[2]));
+                        var colors = imported_style.LineColor?.Split(',');
+                        if (colors?.Length == 3)
+                        {
+                            updatedstyle.RevitLineColor = new Autodesk.Revit.DB.Color(byte.Parse(colors[0]), byte.Parse(colors[1]), byte.Parse(colors[2]));
 
-                        var winmed_color = System.Windows.Media.Brushes.Red.Color;
-                        winmed_color.R = updatedstyle.RevitLineColor.Red;
-                        winmed_color.G = updatedstyle.RevitLineColor.Green;
-                        winmed_color.B = updatedstyle.RevitLineColor.Blue;
-                        var Brush = new System.Windows.Media.SolidColorBrush(winmed_color);
-                        Brush.Opacity = 1;
+                            var winmed_color = System.Windows.Media.Brushes.Red.Color;
+                            winmed_color.R = updatedstyle.RevitLineColor.Red;
+                            winmed_color.G = updatedstyle.RevitLineColor.Green;
+                            winmed_color.B = updatedstyle.RevitLineColor.Blue;
+                            var Brush = new System.Windows.Media.SolidColorBrush(winmed_color);
+                            Brush.Opacity = 1;
 
-                        updatedstyle.Color = Brush;
+                            updatedstyle.Color = Brush;
+                        }
 
                         updatedstyle.LineColor = imported_style.LineColor;
                         updatedstyle.LineWeight = imported_style.LineWeight;

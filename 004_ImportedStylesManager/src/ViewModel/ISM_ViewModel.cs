@@ -245,8 +245,9 @@ namespace Imported_Styles_Manager.ViewModel
             }
             set
             {
-                ISM_Model.selectedmodeindex = value;
                 ISM_Model.save_then_refresh();
+                ISM_Model.selectedmodeindex = value;
+                ISM_Model.refresh_ui();
             }
         }
         /// <summary>
