@@ -10,6 +10,8 @@ using System.Windows.Documents;
 
 namespace Fi2NG.Export2Tiff
 {
+    using View = Autodesk.Revit.DB.View;
+
     /// <summary>
     /// Exports views as TIFF through Revit, renames the files after project and view, then writes
     /// pixel-scale and tie-point tags into each file.
@@ -144,7 +146,7 @@ namespace Fi2NG.Export2Tiff
                     catch (Exception e)
                     {
                         Autodesk.Revit.UI.TaskDialog.Show("R 157", "Export Failed!\n" + e.Message);
-                        if (repeat == 10)
+                        if (repeat == 9)
                         {
                             WrongViews.Clear();
                         }

@@ -55,10 +55,8 @@ namespace Fi2NG.Model
                     orientation_byregionview = false;
                     break;
                 case Classes.ExportOptions.ExportOrientation.ByRegionView:
-                    // ByRegionView also sets orientation_projectnorth, so both flags are true in
-                    // this mode.
                     orientation_internal = false;
-                    orientation_projectnorth = true;
+                    orientation_projectnorth = false;
                     orientation_byregionview = true;
                     break;
                 default:
@@ -79,10 +77,8 @@ namespace Fi2NG.Model
                     export131 = true;
                     export131symetri = false;
                     break;
-                // Any format other than v1.2.2 or v1.3.1 falls back to v1.2.2 output with
-                // export131symetri set.
                 default:
-                    export122 = true;
+                    export122 = false;
                     export131 = false;
                     export131symetri = true;
                     break;

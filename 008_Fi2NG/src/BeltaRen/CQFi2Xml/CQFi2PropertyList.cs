@@ -2,7 +2,6 @@ using Autodesk.Revit.DB.Architecture;
 using Autodesk.Revit.DB.ExtensibleStorage;
 using Autodesk.Revit.UI;
 using Microsoft.Win32;
-using Telsatra.Fi2.ObroVia;
 using System;
 using System.Collections.Generic;
 using System.Data;
@@ -607,7 +606,7 @@ namespace BeltaRen.CQFi2Xml
                 Galberix.Fi2express.ValueValue intRefVal = new Galberix.Fi2express.ValueValue();
                 intRefVal.Content = fi2xml_id_text;
                 intRef.Code = "F.V";
-                intRef.Value = intRefVal;
+                intRef.ValueData = intRefVal;
                 message.Messageheader.Sender.References = new Galberix.Fi2express.ValueCollection();
                 message.Messageheader.Sender.References.Add(intRef);
                 message.Messageheader.Version = "1.3";

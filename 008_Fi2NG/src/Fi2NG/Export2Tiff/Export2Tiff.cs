@@ -5,11 +5,12 @@ using System.Linq;
 using Autodesk.Revit.Attributes;
 using Autodesk.Revit.DB;
 using Autodesk.Revit.UI;
-using GalberixFi2Express;
 using Fi2NG.Export2Tiff;
 
 namespace Fi2NG.Export2Tiff
 {
+    using View = Autodesk.Revit.DB.View;
+
     [Transaction(TransactionMode.Manual)]
     [Regeneration(RegenerationOption.Manual)]
     public class Export2Tiff : IExternalCommand
@@ -211,7 +212,7 @@ namespace Fi2NG.Export2Tiff
                             tiffPlanView.CropBoxActive = true;
                             tiffPlanView.CropBoxVisible = true;
 
-                            tiffPlanView.get_Parameter(BuiltInParameter.VIEW_TEMPLATE).Set(viewFamilyType.Id);
+                            tiffPlanView.ChangeTypeId(viewFamilyType.Id);
 
                             foreach (var id in elementsToHide)
                             {

@@ -1,10 +1,6 @@
-using GalberixFi2Express;
-using GalberixFi2Express.Classes;
-using GalberixFi2Express.Extension;
 using Autodesk.Revit.DB;
 using Autodesk.Revit.DB.Architecture;
 using Autodesk.Revit.UI;
-using Autodesk_Revit_Import_Export_Shared.Classes;
 using Fi2NG.Model.Classes;
 using Microsoft.Win32;
 using System;
@@ -16,8 +12,6 @@ using System.Text.Json;
 using System.Windows;
 using System.Windows.Media;
 using System.Xml.Serialization;
-using static GalberixFi2Express.GlobalSettings;
-using static Fi2NG.Model.UI.FVM_ChannelImportExport;
 using Point = System.Windows.Point;
 using Transform = Autodesk.Revit.DB.Transform;
 

@@ -5,8 +5,8 @@ using System.IO;
 using Autodesk.Revit.DB;
 using Autodesk.Revit.UI;
 using Fi2NG.Model.Classes;
-using Fi2NG.Model.Classes.ExportOptions;
-using Albenix_Utilities;
+using static Fi2NG.Model.Classes.ExportOptions;
+using static Fi2NG.Model.Albenix_Utilities;
 using BeltaRen.CQFi2Xml;
 
 namespace Fi2NG.Model

@@ -16,7 +16,6 @@ using Autodesk.Revit.UI;
 using System.Linq.Expressions;
 using System.Collections;
 using System.Collections.ObjectModel;
-using System.ComponentModel.DataAnnotations;
 using Fi2NG.Model.Interface;
 
 
@@ -511,13 +510,11 @@ namespace Fi2NG.Model
                     // The file holds two lists: index 0 is the 18 standard mappings, index 1 the
                     // custom parameters. A file with fewer than two lists throws here and lands in
                     // the catch.
-                    ConfigurationManager.standardParameters = parameters[0];
-
                     // Older files spell the tag "LevelAtemp"; renaming it here lets the lookups by
                     // "LevelATemp" in MatchConfigurationManager find it.
-                    if(ConfigurationManager.standardParameters.FirstOrDefault(p => p.Tag == "LevelAtemp")!=null)
+                    if(parameters[0].FirstOrDefault(p => p.Tag == "LevelAtemp")!=null)
                     {
-                        ConfigurationManager.standardParameters.FirstOrDefault(p => p.Tag == "LevelAtemp").Tag = "LevelATemp";
+                        parameters[0].FirstOrDefault(p => p.Tag == "LevelAtemp").Tag = "LevelATemp";
                     }
 
                     // A null second list leaves the custom parameters unchanged; when present,

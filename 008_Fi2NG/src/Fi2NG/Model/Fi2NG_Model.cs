@@ -12,7 +12,6 @@ using Fi2NG.Model.Classes;
 using Fi2NG.ViewModel;
 using Fi2NG.Model.Data;
 using Fi2NG.View;
-using Fi2NG.Model.ExtensibleStorages;
 using Fi2NG.Model.Parameters;
 
 using System.Text.RegularExpressions;
@@ -355,7 +354,7 @@ namespace Fi2NG.Model
             {
                 foreach (var fi2Room in all_fi2rooms)
                 {
-                    if (fi2Room.GUID != null || fi2Room.GUID != "")
+                    if (fi2Room.GUID != null && fi2Room.GUID != "")
                     {
                         fi2Room.PreviewRegions = previewRegions.Where(x => x.GUID == fi2Room.GUID && x.PhaseId.Equals(fi2Room.PhaseId)).ToList();
                         fi2Room.UpdatePreviewRegions();
@@ -766,7 +765,7 @@ namespace Fi2NG.Model
                                 }
                                 else
                                 {
-                                    param_bta.Set(0);
+                                    param_bta.Set(0.0);
                                 }
                             }
                             if (param_bra != null)
@@ -777,7 +776,7 @@ namespace Fi2NG.Model
                                 }
                                 else
                                 {
-                                    param_bra.Set(0);
+                                    param_bra.Set(0.0);
                                 }
                             }
                             if (param_nta != null)
@@ -788,7 +787,7 @@ namespace Fi2NG.Model
                                 }
                                 else
                                 {
-                                    param_nta.Set(0);
+                                    param_nta.Set(0.0);
                                 }
                             }
 

@@ -5,6 +5,8 @@ using Autodesk.Revit.DB;
 
 namespace Fi2NG.Model
 {
+    using View = Autodesk.Revit.DB.View;
+
     internal class Utilities
     {
         public static IList<Element> getElements_of_category(BuiltInCategory kategori, Document doc)

@@ -1,4 +1,3 @@
-using Fi2NG.View.Converters;
 using System;
 using System.Windows;
 using System.Windows.Controls;

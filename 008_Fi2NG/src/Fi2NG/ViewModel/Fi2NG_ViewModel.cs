@@ -415,17 +415,15 @@ namespace Fi2NG.ViewModel
 
         public void Model_PropertyChanged(object sender, PropertyChangedEventArgs e)
         {
-            // "Combos" stands for a whole set of combo changes. The index names raised here are
-            // lower-case, so they match no property of this class, and bindings to the
-            // Selected*Index properties do not refresh from them.
+            // "Combos" stands for a whole set of combo changes.
             if (e.PropertyName == "Combos")
             {
                 RaisePropertyChanged("ComboProperties");
                 RaisePropertyChanged("ComboBuildings");
                 RaisePropertyChanged("ComboPlanes");
-                RaisePropertyChanged("selectedpropertyindex");
-                RaisePropertyChanged("selectedbuildingindex");
-                RaisePropertyChanged("selectedplaneindex");
+                RaisePropertyChanged("SelectedPropertyIndex");
+                RaisePropertyChanged("SelectedBuildingIndex");
+                RaisePropertyChanged("SelectedPlaneIndex");
             }
 
             // Only these names are forwarded; any other model event is dropped.
