@@ -1,3 +1,4 @@
+<Collection("Licence")>
 Public Class LicenseTests
 
     <Fact>
@@ -5,8 +6,9 @@ Public Class LicenseTests
         Settings.LicensePath = Path.Combine(Path.GetTempPath, "missing-fi2express.lic")
         Assert.Throws(Of ComponentModel.LicenseException)(Sub() IBLicenseProvider.ValidateLicens())
 
-        Settings.LicensePath = Path.GetTempFileName
-        File.WriteAllText(Settings.LicensePath, "not a licence")
+        Dim licence = Path.GetTempFileName
+        File.WriteAllText(licence, "not a licence")
+        Settings.LicensePath = licence
         Assert.Throws(Of ComponentModel.LicenseException)(Sub() IBLicenseProvider.ValidateLicens())
     End Sub
 

@@ -1,3 +1,4 @@
+<Collection("Licence")>
 Public Class PropertymessageTests
 
     Private Shared ReadOnly Serializer As New XmlSerializer(GetType(PropertymessageData), New XmlRootAttribute("fi2messagedata") With {.Namespace = Messagebase.TargetNamespace})
