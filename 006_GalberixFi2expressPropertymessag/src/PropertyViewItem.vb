@@ -391,14 +391,15 @@ Partial Public Class ItemAppareaItem
 
     ''' <summary>
     ''' Expects the reader on the fi2itemappareaitem start tag: usage is read there, Read steps
-    ''' to the child, and ReadElementString consumes it.
+    ''' to the child, and ReadElementString consumes it. Stops on its own end tag, with or
+    ''' without whitespace before it.
     ''' </summary>
     Public Sub ReadXml(ByVal reader As System.Xml.XmlReader) Implements System.Xml.Serialization.IXmlSerializable.ReadXml
         Me.usageField = reader("usage")
         reader.Read()
         ' ReadElementString throws if the content element here is not fi2apparea_id.
         Me.fi2apparea_idField = reader.ReadElementString("fi2apparea_id")
-        reader.Read()
+        reader.MoveToContent()
     End Sub
 
     Public Sub WriteXml(ByVal writer As System.Xml.XmlWriter) Implements System.Xml.Serialization.IXmlSerializable.WriteXml
@@ -562,7 +563,7 @@ Partial Public Class ItemIdentification
                 Dim appitem1 As New ItemAppareaItem
                 appitem1.ReadXml(reader)
                 fi2itemappareaitemField.Add(appitem1)
-                ' ItemAppareaItem.ReadXml can stop on an end tag. That tag is consumed here so
+                ' ItemAppareaItem.ReadXml stops on its own end tag. That tag is consumed here so
                 ' MoveToContent sees the next sibling.
                 If reader.NodeType = Xml.XmlNodeType.EndElement Then
                     .Read()

@@ -14,13 +14,12 @@ Partial Public Class ViewItemCollection
 #Region "Methods"
 
     ''' <summary>
-    ''' Always creates a typed ViewItem, even when IsUntyped is set. A Nothing or empty id
-    ''' leaves ItemId unset.
+    ''' Creates the item as Add(Type) does, so untyped when IsUntyped is set. A Nothing or
+    ''' empty id leaves ItemId unset.
     ''' </summary>
     Public Overloads Function Add(ByVal item As StandardBase) As ViewItem
         Dim itemType As Type = item.GetType
-        Dim itemViewItem As New ViewItem(itemType)
-        MyBase.Add(itemViewItem)
+        Dim itemViewItem As ViewItem = Add(itemType)
         Dim id = item.IdAttribute
         If id IsNot Nothing AndAlso id.Length > 0 Then
             itemViewItem.Identification.ItemId = id

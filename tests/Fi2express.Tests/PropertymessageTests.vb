@@ -3,15 +3,20 @@ Public Class PropertymessageTests
 
     Private Shared ReadOnly Serializer As New XmlSerializer(GetType(PropertymessageData), New XmlRootAttribute("fi2messagedata") With {.Namespace = Messagebase.TargetNamespace})
 
-    ' Indented, as Save writes a message.
-    Private Shared Function Write(ByVal data As PropertymessageData) As String
+    ' Indented, as Save writes a message, or on one line, as another system may write it.
+    Private Shared Function Write(ByVal data As PropertymessageData, Optional ByVal indent As Boolean = True) As String
         Dim text As New StringWriter
-        Serializer.Serialize(text, data)
+        Serializer.Serialize(XmlWriter.Create(text, New XmlWriterSettings With {.Indent = indent}), data)
         Return text.ToString
     End Function
 
+    ' Read as Load reads: whitespace nodes are reported.
+    Private Shared Function Read(ByVal xml As String) As PropertymessageData
+        Return CType(Serializer.Deserialize(New XmlTextReader(New StringReader(xml))), PropertymessageData)
+    End Function
+
     <Fact>
-    Public Sub MessageData_WrittenIndented_ReadsBackEqual()
+    Public Sub MessageData_WrittenIndentedOrNot_ReadsBackEqual()
         Dim data As New PropertymessageData
         Dim prop As New [Property] With {.IdAttribute = "P1"}
         Dim struct As New [Structure] With {.IdAttribute = "S1"}
@@ -32,22 +37,30 @@ Public Class PropertymessageTests
             .Class = New [Class]("FAST", Nothing, Nothing)
             .ViewIds.Add(New ViewId With {.Viewname = "fi2propertyview_005", .Usage = "main", .Value = "V5"})
         End With
-        propItem.ViewItems.Add(struct).ViewItems.Add(floor).ViewItems.Add(space)
+        Dim structItem = propItem.ViewItems.Add(struct)
+        ' An apparea item as the last child of an identification.
+        structItem.Identification.AppareaItems.Add(New ItemAppareaItem With {.Usage = "ritning", .Id = "A1"})
+        structItem.ViewItems.Add(floor).ViewItems.Add(space)
         Dim flat = CType(data.ViewList.Add(0), PropertyViewFlat)
         flat.Guid = "G1"
         flat.Id = "VF"
         flat.Usage = "flat"
         flat.PropertyViewItems.Add(New ItemIdentification With {.IdAttribute = "I1", .ItemId = "R1", .Name = "Kök"})
         data.ViewList.Add(5)
+        ' Items added by entity to a custom view are untyped, nested ones too.
+        data.ViewList.Add().ViewItems.Add(prop).ViewItems.Add(struct)
         data.AppareaList.Add(New AppareaItem With {.Id = "A1", .Owner = "Ägare", .Usage = "DOKUMENT", .Data = "<doc><title>Ritning</title></doc>"})
 
         Dim xml = Write(data)
-        ' Read as Load reads: whitespace nodes are reported.
-        Dim back = CType(Serializer.Deserialize(New XmlTextReader(New StringReader(xml))), PropertymessageData)
+        Dim back = Read(xml)
         Assert.Equal(xml, Write(back))
+        Assert.Equal(xml, Write(Read(Write(data, False))))
 
         Assert.Equal("Kök", back.DataList.Spaces(0).Name)
-        Assert.Equal(3, back.ViewList.Count)
+        Assert.Equal(4, back.ViewList.Count)
+        Assert.Equal("A1", back.ViewList(0).ViewItems(0).ViewItems(0).Identification.AppareaItems(0).Id)
+        Assert.Contains("<fi2untypeditem itemtype=""Structure""", xml)
+        Assert.IsType(Of UntypedViewItem)(back.ViewList(3).ViewItems(0).ViewItems(0))
         Dim propBack = back.ViewList(0).ViewItems(0)
         Assert.Equal("VP1", propBack.IdAttribute)
         Assert.Equal({"IP1", "GUID", "Fastighet", "FAST", "P1"}, {propBack.Identification.IdAttribute, propBack.Identification.UsageAttribute, propBack.Identification.Name, propBack.Identification.Class.Code, propBack.Identification.ItemId})
