@@ -488,10 +488,7 @@ namespace Imported_Styles_Manager.Model
                     }
                     else
                     {
-                        // The spaced "< Unknown >" differs from the "<Unknown>" written by
-                        // get_object_styles_for_category, so a missing pattern in two imports
-                        // shows as "<Varies>".
-                        pattern_name = "< Unknown >";
+                        pattern_name = "<Unknown>";
                     }
                 }
                 else
@@ -531,9 +528,8 @@ namespace Imported_Styles_Manager.Model
 
             if (gfx.Material != "<Varies>")
             {
-                // A null material on any import after the first marks the row "<Varies>", even
-                // when the first import had none as well ("None").
-                if (category.Material != null && gfx.Material == category.Material.Name.ToString())
+                // No material on both imports stays "None", as get_object_styles_for_category names it.
+                if (gfx.Material == (category.Material == null ? "None" : category.Material.Name.ToString()))
                 {
                 }
                 else
