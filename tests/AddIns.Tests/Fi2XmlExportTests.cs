@@ -42,7 +42,7 @@ namespace AddIns.Tests
         static XElement[] Named(XContainer x, string name) => x.Descendants().Where(e => e.Name.LocalName == name).ToArray();
 
         /// <summary>
-        /// The outer ring and the hole rings of the area's outline, each point as "x y z".
+        /// The outer ring and the hole rings of the first room's area outline, each point as "x y z".
         /// </summary>
         static (string[] outer, string[][] holes) Outline(XDocument xml, string code, ExportFormat format)
         {
@@ -51,10 +51,10 @@ namespace AddIns.Tests
                 : ring.Elements().Where(v => v.Name.LocalName == "fi2vertex").Select(v => (string)v.Attribute("x") + " " + (string)v.Attribute("y") + " " + (string)v.Attribute("z")).ToArray();
             if (format == ExportFormat.Fi2XMLv122)
             {
-                var item = Named(xml, "fi2appareaitem").Single(i => (string)i.Attribute("usage") == code);
+                var item = Named(xml, "fi2appareaitem").First(i => (string)i.Attribute("usage") == code);
                 return (Points(Named(item, "outerCurve").Single()), Named(item, "innerCurves").SelectMany(c => c.Elements()).Select(Points).ToArray());
             }
-            var area = Named(xml, "fi2space_area").Single(a => Named(a, "fi2area_code")[0].Value == code);
+            var area = Named(xml, "fi2space_area").First(a => Named(a, "fi2area_code")[0].Value == code);
             return (Points(Named(area, "fi2polygon")[0]), Named(area, "fi2interference").Select(Points).ToArray());
         }
 
@@ -69,12 +69,16 @@ namespace AddIns.Tests
 
             var level1 = XDocument.Load(Path.Combine(folder, "Project Level 1 New Construction.xml"));
             Assert.Single(Named(level1, "fi2property"));
-            Assert.Single(Named(level1, "fi2structure"));
-            Assert.Contains(Named(level1, "fi2floor").Single().Descendants(), e => e.Value == "92.9");
-            // Store (102) has no property, building or plan GUID: only Office is written.
-            Assert.Equal("Office", Named(Named(level1, "fi2space").Single(), "fi2space_name").Single().Value);
+            Assert.Contains(Named(level1, "fi2floor")[0].Descendants(), e => e.Value == "92.9");
+            // Store (102) has no property, building or plan GUID: only Office (building A) and
+            // Lab (building B) are written.
+            Assert.Equal(new[] { "Office", "Lab" }, Named(level1, "fi2space_name").Select(n => n.Value));
             Assert.Equal(new[] { "BRA 15.51", "BTA 18.58", "NTA 0" },
-                Named(level1, "fi2space_area").Select(a => Named(a, "fi2area_code")[0].Value + " " + Named(a, "fi2area_value")[0].Value));
+                Named(Named(level1, "fi2space")[0], "fi2space_area").Select(a => Named(a, "fi2area_code")[0].Value + " " + Named(a, "fi2area_value")[0].Value));
+            // The view list holds each building with its own floor and space, as the data list.
+            Assert.Equal(2, Named(level1, "fi2structureitem").Count(s => Named(s, "fi2flooritem").Length == 1 && Named(s, "fi2spaceitem").Length == 1));
+            foreach (var (data, view) in new[] { ("fi2structure", "fi2structureid"), ("fi2floor", "fi2floorid"), ("fi2space", "fi2spaceid") })
+                Assert.Equal(Named(level1, data).Select(e => (string)e.Attribute("id")), Named(level1, view).Select(e => Named(e, "fi2itemid")[0].Value));
 
             var bta = Outline(level1, "BTA", format);
             Assert.Equal(new[] { "0 0 0", "6096 0 0", "6096 3048 0", "0 3048 0" }, bta.outer);

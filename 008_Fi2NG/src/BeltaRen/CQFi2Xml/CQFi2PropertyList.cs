@@ -867,13 +867,9 @@ namespace BeltaRen.CQFi2Xml
                                 fi2SpaceItem.Fi2NGSpaceId = fi2RumsId;
                                 fi2Floor.Fi2NGSpaceItems.Add(fi2SpaceItem);
                             }
-                            // This member holds a single floor item. Each floor in the loop
-                            // overwrites the one set before it.
-                            structure.Fi2NGFloorItem = fi2Floor;
+                            structure.Fi2NGFloorItems.Add(fi2Floor);
                         }
-                        // This member holds a single structure item. Each structure in the loop
-                        // overwrites the one set before it.
-                        property.Fi2NGStructureItem = structure;
+                        property.Fi2NGStructureItems.Add(structure);
                     }
                     message.Fi2NGMessageData.Fi2NGViewList.Fi2NGPropertyView06.Fi2NGPropertyItems.Add(property);
                 }

@@ -958,8 +958,8 @@ namespace Fi2NG.Model
         }
 
         /// <summary>
-        /// Builds a region from the room's finish boundary and marks any non-NTA result with a
-        /// comment and an orange outline. Only the first boundary loop is used, so inner loops such
+        /// Builds a region from the room's finish boundary and marks it, when it stands in for a
+        /// non-NTA area, with a comment and an orange outline. Only the first boundary loop is used, so inner loops such
         /// as holes are dropped.
         /// </summary>
         private FilledRegion try_with_NTA_instead(Autodesk.Revit.DB.Architecture.Room revit_room, Autodesk.Revit.DB.View view, Albenix_Utilities.XmlAreaType areaclass) 
@@ -1003,11 +1003,10 @@ namespace Fi2NG.Model
                     } 
                     catch 
                     {
-                        oFRegion = create_circle_instead(revit_room, view);
+                        // The circle keeps its own red marking.
+                        return create_circle_instead(revit_room, view);
                     }
 
-                    // If create_circle_instead just ran, this overwrites its red "Circle" marking
-                    // with the orange NTA one.
                     if (areaclass != Albenix_Utilities.XmlAreaType.NTA)
                     {
                         oFRegion.get_Parameter(BuiltInParameter.ALL_MODEL_INSTANCE_COMMENTS).Set("Failed - Replaced with NTA");
@@ -1039,7 +1038,7 @@ namespace Fi2NG.Model
                         }
                         catch
                         {
-                            oFRegion = create_circle_instead(revit_room, view);
+                            return create_circle_instead(revit_room, view);
                         }
                         if (areaclass != Albenix_Utilities.XmlAreaType.NTA)
                         {
@@ -1098,9 +1097,9 @@ namespace Fi2NG.Model
             PathGeometry wall_cut_pg = new PathGeometry();
 
 
-            // This reads fi2rooms, the filtered list, so rooms hidden by the current filters are
-            // not subtracted. XLA geometry is cached on each room after it is first computed.
-            foreach (var fi2r in fi2rooms.Where(r => r.Zone!=fi2Room.Zone && r.LevelId == fi2Room.LevelId))
+            // This reads all_fi2rooms, so rooms hidden by the current filters are subtracted as
+            // well. XLA geometry is cached on each room after it is first computed.
+            foreach (var fi2r in all_fi2rooms.Where(r => r.Zone!=fi2Room.Zone && r.LevelId == fi2Room.LevelId))
             {
                 if (fi2r.XLAPathGeometry == null) 
                 {
@@ -1699,7 +1698,11 @@ namespace Fi2NG.Model
 
 
                 exportselection_wpf_window.DataContext = viewModel;
-                viewModel.Fi2NG_ExportSelection_Model.OnRequestClose += (s, e) => { exportselection_wpf_window.Dispose(); };
+                // The close box does what the Close button does. Once either side has started
+                // closing, the other is not called again, so the two don't call each other.
+                var closing = false;
+                viewModel.Fi2NG_ExportSelection_Model.OnRequestClose += (s, e) => { if (!closing) { closing = true; exportselection_wpf_window.Dispose(); } };
+                exportselection_wpf_window.Closing += (s, e) => { if (!closing) { closing = true; viewModel.Fi2NG_ExportSelection_Model.button_close(); } };
                 exportselection_wpf_window.ShowDialog();
 
             }
@@ -1748,8 +1751,7 @@ namespace Fi2NG.Model
                 var parameter_problems = "";
                 // A throwaway transaction that creates a test region to confirm the GUID and
                 // area-class parameters are bound to filled regions, then always rolls back. It
-                // also checks room parameters on the first listed room, not the first selected
-                // one.
+                // also checks room parameters on the first selected room.
                 using (Transaction t = new Transaction(ConfigurationManager.doc, "Fi2NG - Temporary Transaction"))
                 {
                     t.Start(); //ABORTED
@@ -1769,17 +1771,15 @@ namespace Fi2NG.Model
                         curveLoopList.Add(curveLoop);
 
 
-                        // The test region goes into the NTA plan of the first listed room. That
-                        // plan exists only if this room's level and phase were covered by
-                        // CreateFloorPlanByAreaTypes. Otherwise First() throws and the catch
-                        // reports a general failure.
-                        var test_view = GetFloorPlansByAreaType(GetViewFamilyTypeByAreaName("Fi2NTA"),fi2rooms.First().LevelId, fi2rooms.First().PhaseId);
+                        // The test region goes into the NTA plan of the first selected room,
+                        // which CreateFloorPlanByAreaTypes made for its level and phase.
+                        var test_view = GetFloorPlansByAreaType(GetViewFamilyTypeByAreaName("Fi2NTA"),fi2rooms.First(r => r.Selected).LevelId, fi2rooms.First(r => r.Selected).PhaseId);
                         FilledRegion fRegionTest = FilledRegion.Create(ConfigurationManager.doc, get_hatch_type().Id, test_view.First().Id, curveLoopList);
 
                         var parameter_guid = fRegionTest.LookupParameter(ConfigurationManager.standardParameters.FirstOrDefault(x => x.Tag == "RoomGUID").ParameterName);
                         var parameter_areaclass = fRegionTest.LookupParameter(ConfigurationManager.standardParameters.FirstOrDefault(x => x.Tag == "PreviewAreaClass").ParameterName);
                         
-                        var testroom = ConfigurationManager.doc.GetElement(fi2rooms.First().Id);
+                        var testroom = ConfigurationManager.doc.GetElement(fi2rooms.First(r => r.Selected).Id);
                         var param_guid = testroom.LookupParameter(ConfigurationManager.standardParameters.FirstOrDefault(x => x.Tag == "RoomGUID").ParameterName);
                         var param_zone = testroom.LookupParameter(ConfigurationManager.standardParameters.FirstOrDefault(x => x.Tag == "RoomZone").ParameterName);
                         var param_bta = testroom.LookupParameter(ConfigurationManager.standardParameters.FirstOrDefault(x => x.Tag == "RoomBTA").ParameterName);

@@ -87,7 +87,7 @@ namespace Fi2NG.Fi2NGClasses
         [XmlElement("fi2propertyid")]
         public Fi2NGItemId Fi2NGPropertyId { get; set; }
         [XmlElement("fi2structureitem")]
-        public Fi2NGStructureItem Fi2NGStructureItem { get; set; }
+        public List<Fi2NGStructureItem> Fi2NGStructureItems { get; set; } = new List<Fi2NGStructureItem>();
     }
 
     public class Fi2NGStructureItem
@@ -95,7 +95,7 @@ namespace Fi2NG.Fi2NGClasses
         [XmlElement("fi2structureid")]
         public Fi2NGItemId Fi2NGStructureId { get; set; }
         [XmlElement("fi2flooritem")]
-        public Fi2NGFloorItem Fi2NGFloorItem { get; set; }
+        public List<Fi2NGFloorItem> Fi2NGFloorItems { get; set; } = new List<Fi2NGFloorItem>();
     }
 
     public class Fi2NGFloorItem
