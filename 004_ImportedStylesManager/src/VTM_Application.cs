@@ -25,9 +25,13 @@ namespace Imported_Styles_Manager
             data = commandData;
 
 
-            // Throws when the document has no Revit link, and GetLinkDocument gives null when that
-            // link is not loaded.
-            Document linkdoc = (Utilities.getElements_of_category(BuiltInCategory.OST_RvtLinks, doc).First() as RevitLinkInstance).GetLinkDocument();
+            // Null when the document has no Revit link, or when that link is not loaded.
+            Document linkdoc = (Utilities.getElements_of_category(BuiltInCategory.OST_RvtLinks, doc).FirstOrDefault() as RevitLinkInstance)?.GetLinkDocument();
+            if (linkdoc == null)
+            {
+                message = "The document has no loaded Revit link.";
+                return Result.Failed;
+            }
 
             //alle viewtemplates
             IList<Autodesk.Revit.DB.View> viewtemplates = Utilities.getElements_of_category(BuiltInCategory.OST_Views, linkdoc).Cast<Autodesk.Revit.DB.View>().Where(v => v.IsTemplate).ToList();
@@ -35,9 +39,13 @@ namespace Imported_Styles_Manager
 
             //das eine viewtemplate
             Autodesk.Revit.DB.View viewtemplate_link = viewtemplates.FirstOrDefault(v => v.Name == "NV Plan - 1_50 Snitt");
-            // Both lookups give null when no template has this name, and the GetCategoryOverrides
-            // calls below then throw.
+            // Both lookups give null when no template has this name.
             Autodesk.Revit.DB.View viewtemplate2 = viewtemplates2.FirstOrDefault(v => v.Name == "NV Plan - 1_50 Snitt");
+            if (viewtemplate_link == null || viewtemplate2 == null)
+            {
+                message = "No view template \"NV Plan - 1_50 Snitt\" in " + (viewtemplate_link == null ? linkdoc.PathName : doc.PathName);
+                return Result.Failed;
+            }
 
             //Nachricht fürs Popup
             String message2 = "";

@@ -14,40 +14,49 @@ namespace AddIns.Tests
         const string DoorCut = "{{ \"category\": \"OST_Doors\", \"cutForegroundPatternColor\": [{0}] }}";
 
         /// <summary>
-        /// Runs the command on a host whose link's template overrides the door cut colour with
-        /// 255, 0, 128, and gives the dialog's text.
+        /// Runs the command on a host with these view templates and links, and gives its result,
+        /// its message and the dialog's text.
         /// </summary>
-        static string Run(string hostOverrides, out string host, out string link)
+        static Result Run(string templates, string links, out string message, out string text, out string host)
         {
             string file = Path.Combine(Path.GetTempPath(), "vtm-" + Guid.NewGuid() + ".json");
-            File.WriteAllText(file, "{ \"viewTemplates\": [" + string.Format(Template, hostOverrides) + "], \"links\": [{ \"name\": \"Link.rvt\", \"model\": { \"viewTemplates\": ["
-                + string.Format(Template, string.Format(DoorCut, "255, 0, 128")) + "] } }] }");
+            File.WriteAllText(file, "{ \"viewTemplates\": [" + templates + "], \"links\": [" + links + "] }");
             host = Path.ChangeExtension(file, ".rvt");
-            link = Path.Combine(Path.GetTempPath(), "Link.rvt");
             var console = Console.Out;
             var output = new StringWriter();
             Console.SetOut(output);
             try
             {
-                string message = "";
-                Assert.Equal(Result.Succeeded, new VTM_Application().Execute(RevitHost.Host.Open(file), ref message, new ElementSet()));
+                message = "";
+                return new VTM_Application().Execute(RevitHost.Host.Open(file), ref message, new ElementSet());
             }
             finally
             {
                 Console.SetOut(console);
                 File.Delete(file);
+                text = output.ToString();
             }
-            return output.ToString();
         }
 
         [Fact]
         public void Execute_ShowsEachDocumentsDoorCutColour_OnlyWhereItsTemplateOverridesIt()
         {
-            string text = Run(string.Format(DoorCut, "0, 128, 255"), out string host, out string link);
+            // The link's template overrides the door cut colour with 255, 0, 128.
+            string links = "{ \"name\": \"Link.rvt\", \"model\": { \"viewTemplates\": [" + string.Format(Template, string.Format(DoorCut, "255, 0, 128")) + "] } }";
+            string link = Path.Combine(Path.GetTempPath(), "Link.rvt");
+
+            Assert.Equal(Result.Succeeded, Run(string.Format(Template, string.Format(DoorCut, "0, 128, 255")), links, out _, out string text, out string host));
             Assert.Equal("TaskDialog \"R\": \n" + link + "\n255, 0, 128\n" + host + "\n0, 128, 255" + Environment.NewLine, text);
 
-            text = Run("", out host, out link);
+            Assert.Equal(Result.Succeeded, Run(string.Format(Template, ""), links, out _, out text, out host));
             Assert.Equal("TaskDialog \"R\": \n" + link + "\n255, 0, 128" + Environment.NewLine, text);
+
+            // Without a link, or without the template in one document, it fails with a message.
+            Assert.Equal(Result.Failed, Run(string.Format(Template, ""), "", out string message, out _, out host));
+            Assert.Equal("The document has no loaded Revit link.", message);
+
+            Assert.Equal(Result.Failed, Run("", links, out message, out _, out host));
+            Assert.Equal("No view template \"NV Plan - 1_50 Snitt\" in " + host, message);
         }
     }
 }
