@@ -158,8 +158,6 @@ Public Class List
         ' Serialized to memory first so the result can be edited as an XmlDocument before it is
         ' written.
         xs = New XmlSerializer(GetType(List))
-        ' FileMode.Create replaces an existing file of that name.
-        Dim fs As New FileStream(filename, FileMode.Create)
         Dim ms As New MemoryStream
         xs.Serialize(ms, Me)
         ms.Position = 0
@@ -182,9 +180,11 @@ Public Class List
         ' Encoding.UTF8 writes a byte order mark at the start of the file.
         xws.Encoding = System.Text.Encoding.UTF8
         xws.Indent = True
-        Dim xw As XmlWriter = XmlWriter.Create(fs, xws)
-        xd.Save(xw)
-        fs.Close()
+        ' FileMode.Create replaces an existing file of that name, once the document is built.
+        Using fs As New FileStream(filename, FileMode.Create)
+            Dim xw As XmlWriter = XmlWriter.Create(fs, xws)
+            xd.Save(xw)
+        End Using
 
         ' Failures surface as exceptions, never as False.
         Return True
@@ -240,12 +240,12 @@ Public Class List
     Public Shared Function Load(ByVal listUri As Uri) As List
         Dim x As New XmlSerializer(GetType(List))
         ' AbsoluteUri lets XmlTextReader open web and file addresses alike.
-        Dim read As New XmlTextReader(listUri.AbsoluteUri)
-        ' A DOCTYPE is skipped rather than processed, so no external DTD is fetched.
-        read.DtdProcessing = DtdProcessing.Ignore
-        Dim c As List = CType(x.Deserialize(read), List)
-        read.Close()
-        Return c
+        Using read As New XmlTextReader(listUri.AbsoluteUri)
+            ' A DOCTYPE is skipped rather than processed, so no external DTD is fetched.
+            read.DtdProcessing = DtdProcessing.Ignore
+            Dim c As List = CType(x.Deserialize(read), List)
+            Return c
+        End Using
     End Function
 #End Region
 
@@ -491,7 +491,7 @@ Public Class Listitem
         ' Only descendants are returned, in pre-order. An item without a value is left out unless
         ' includeGroupnodes, but its children are still walked.
         Dim returnList As New List(Of Listitem)
-        For Each li As Listitem In Listitems
+        For Each li As Listitem In node.Listitems
             If includeGroupnodes Then
                 returnList.Add(li)
             ElseIf Not String.IsNullOrEmpty(li.Value) Then

@@ -132,9 +132,9 @@ Public Class AppareaItem
             Extra.WriteOptionalAttribute(writer, "origin", Me.originField)
             If Me.fi2apparea_dataField IsNot Nothing Then
                 writer.WriteStartElement("fi2apparea_data")
-                ' The stored text is parsed again and copied node by node, so it is written as
-                ' markup, not as escaped text. It must be parseable by XmlTextReader.
-                Dim dataReader As New System.Xml.XmlTextReader(New System.IO.StringReader(CStr(Me.fi2apparea_dataField)))
+                ' The stored text is parsed again as element content (text, any number of
+                ' elements) and copied node by node, so it is written as markup, not as escaped text.
+                Dim dataReader As New System.Xml.XmlTextReader(CStr(Me.fi2apparea_dataField), System.Xml.XmlNodeType.Element, Nothing)
                 ' A DOCTYPE in the stored text makes the copy throw instead of being
                 ' processed.
                 dataReader.DtdProcessing = System.Xml.DtdProcessing.Prohibit

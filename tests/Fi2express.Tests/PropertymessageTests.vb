@@ -50,6 +50,8 @@ Public Class PropertymessageTests
         ' Items added by entity to a custom view are untyped, nested ones too.
         data.ViewList.Add().ViewItems.Add(prop).ViewItems.Add(struct)
         data.AppareaList.Add(New AppareaItem With {.Id = "A1", .Owner = "Ägare", .Usage = "DOKUMENT", .Data = "<doc><title>Ritning</title></doc>"})
+        ' Data of several elements side by side, as read from another system's message.
+        data.AppareaList.Add(New AppareaItem With {.Id = "A2", .Data = "<page>1</page><page>2</page>"})
 
         Dim xml = Write(data)
         Dim back = Read(xml)
@@ -70,6 +72,7 @@ Public Class PropertymessageTests
         Assert.Equal({"G1", "VF", "flat", "Kök"}, {flatBack.Guid, flatBack.Id, flatBack.Usage, flatBack.PropertyViewItems(0).Name})
         Assert.Equal("Ägare", back.AppareaList(0).Owner)
         Assert.Contains("<title>Ritning</title>", CStr(back.AppareaList(0).Data))
+        Assert.Contains(">2</page>", CStr(back.AppareaList(1).Data))
 
         Assert.Throws(Of TypeLoadException)(Sub() data.ViewList.Add(10))
     End Sub
