@@ -26,6 +26,8 @@ Public Class Funktioner
             Dim name As String = If(objnode.Attributes("id") IsNot Nothing, objnode.Attributes("id").Value, "unknown")
             For Each node As XmlNode In nodeList
                 Dim code As XmlNode = node.SelectSingleNode("fi2class_code")
+                ' A classlist without a code has no code to check.
+                If code Is Nothing Then Continue For
                 ' Every code is checked against list CX001_002_002, ignoring case.
                 Dim isValid = Galberix.Fi2express.Lists.List.CodeExistsInList(code.InnerText, "CX001_002_002", StringComparison.OrdinalIgnoreCase)
                 result.Add(name & " - " & code.InnerText & " - " & If(isValid, "OK", "Fel"))

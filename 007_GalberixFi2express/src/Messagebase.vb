@@ -137,8 +137,11 @@ Public MustInherit Class Messagebase
 
         If File.Exists(filename) Then
             Dim stream As FileStream = New FileStream(filename, FileMode.Open)
-            messageb = Load(stream, objectType)
-            stream.Close()
+            Try
+                messageb = Load(stream, objectType)
+            Finally
+                stream.Close()
+            End Try
         End If
         Return messageb
     End Function
@@ -174,8 +177,11 @@ Public MustInherit Class Messagebase
     Private Sub SerializeMessage(ByVal filename As String, Optional ByVal stylesheet As String = Nothing, Optional ByVal enableLog As Boolean = False)
         ' FileMode.Create truncates an existing file.
         Dim fileS As FileStream = New FileStream(filename, FileMode.Create)
-        SerializeMessage(fileS, stylesheet)
-        fileS.Close()
+        Try
+            SerializeMessage(fileS, stylesheet)
+        Finally
+            fileS.Close()
+        End Try
         ' Validation runs after the file is closed; the log goes beside it, e.g. out.xml gives
         ' out.log.
         If enableLog Then
@@ -367,9 +373,11 @@ Public MustInherit Class Messagebase
     ''' </summary>
     Friend Shared Function DeserializeMessage(filename As String, objectType As System.Type) As Messagebase
         Dim stream As FileStream = New FileStream(filename, FileMode.Open)
-        Dim messageb As Messagebase = DeserializeMessage(stream, objectType)
-        stream.Close()
-        Return messageb
+        Try
+            Return DeserializeMessage(stream, objectType)
+        Finally
+            stream.Close()
+        End Try
     End Function
 
     Friend Shared Function DeserializeMessage(inStream As Stream, objectType As System.Type) As Messagebase

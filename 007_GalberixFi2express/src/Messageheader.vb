@@ -186,8 +186,8 @@ Public Class Sender
     Private fi2senderdataField As SenderDataCollection = New SenderDataCollection
     Public Sub New()
         MyBase.New()
-        ' A new sender always starts with one fi2reference entry.
-        Me.fi2referenceField.Add("", "", Nothing, Nothing, Nothing)
+        ' A new sender starts with no fi2reference entry: the serializer adds the read ones to
+        ' this collection.
     End Sub
     Public Overridable Sub WriteXml(ByVal writer As System.Xml.XmlWriter)
         Dim AnotherString As String = "SDFSDF"

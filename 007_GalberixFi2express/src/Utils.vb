@@ -72,12 +72,13 @@ Public Class Utils
         ' outPath is created or truncated before the upgrade runs, so it exists even when the
         ' upgrade returns False or throws.
         Dim fileStream As New IO.FileStream(filePath, IO.FileMode.Open)
-        Dim outStream As New IO.FileStream(outPath, IO.FileMode.Create, IO.FileAccess.Write)
+        Dim outStream As IO.FileStream = Nothing
 
         Try
+            outStream = New IO.FileStream(outPath, IO.FileMode.Create, IO.FileAccess.Write)
             Return UpgradeFi2Xml(fileStream, outStream)
         Finally
-            outStream.Close()
+            If outStream IsNot Nothing Then outStream.Close()
             fileStream.Close()
         End Try
 
@@ -294,9 +295,11 @@ Public Class Utils
         If Not IO.File.Exists(filePath) Then Throw New IO.FileNotFoundException("File not found", filePath)
 
         Dim fileStream As New IO.FileStream(filePath, IO.FileMode.Open)
-        Dim ver As Utils.Fi2Version = GetFi2XmlVersion(fileStream)
-        fileStream.Close()
-        Return ver
+        Try
+            Return GetFi2XmlVersion(fileStream)
+        Finally
+            fileStream.Close()
+        End Try
 
     End Function
 
@@ -356,10 +359,10 @@ Public Class Utils
                 If attrib.InnerText.ToLower.Contains("http://www.fi2.se/schemas/") Then
                     If attrib.InnerText.ToLower.Contains("http://www.fi2.se/schemas/1.22") Then
                         Return StringToFi2Version("1.22")
-                    ElseIf attrib.InnerText.ToLower.Contains("http://www.fi2.se/schemas/1.3") Then
-                        Return StringToFi2Version("1.3")
                     ElseIf attrib.InnerText.ToLower.Contains("http://www.fi2.se/schemas/1.31") Then
                         Return StringToFi2Version("1.31")
+                    ElseIf attrib.InnerText.ToLower.Contains("http://www.fi2.se/schemas/1.3") Then
+                        Return StringToFi2Version("1.3")
                     End If
                 End If
             End If

@@ -387,7 +387,7 @@ Public Class ValueValue
 
 
 	''' <summary>
-	''' Typed Object, so Clone can copy it only through a late-bound Clone call.
+	''' Typed Object, so Clone copies it through a late-bound Clone call where its type has one.
 	''' </summary>
 	<System.Xml.Serialization.xmlText, fi2text()> _
 	Public Property Content() as Object
@@ -405,11 +405,12 @@ Public Class ValueValue
 		retval.Unit = me.Unit
 		retval.Valuetype = Me.Valuetype
 
-		' Any error from the late-bound Clone is caught, leaving Content Nothing in the copy. This
-		' covers a Nothing Content and one whose type has no Clone method.
+		' Any error from the late-bound Clone is caught, and the copy takes Content itself. This
+		' covers a Nothing Content and one whose type has no Clone method, such as a number or a date.
 		Try 
 			retval.Content = Me.Content.clone
 		Catch ex as Exception
+			retval.Content = Me.Content
 		End Try 
 
 		Return retval

@@ -49,4 +49,21 @@ Public Class Fi2SerializationTests
         Assert.Equal("m2", back.Value.Unit)
     End Sub
 
+    <Fact>
+    Public Sub SenderReferences_ReadBackAsWritten()
+        Dim header As New Messageheader
+        header.Sender.References.Add("F.V", "R1")
+        Dim xml = Write(header, "fi2messageheader")
+
+        Dim back = CType(New XmlSerializer(GetType(Messageheader), New XmlRootAttribute("fi2messageheader")).Deserialize(New StringReader(xml)), Messageheader)
+        Assert.Equal({"F.V"}, back.Sender.References.Select(Function(r) r.Code))
+    End Sub
+
+    <Fact>
+    Public Sub ValueClone_KeepsANumberContent()
+        Dim value As New Value("BRA")
+        value.ValueData.Content = 12.5
+        Assert.Equal(Of Object)(12.5, CType(value.Clone, Value).ValueData.Content)
+    End Sub
+
 End Class
