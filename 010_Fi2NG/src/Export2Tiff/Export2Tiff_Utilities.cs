@@ -124,12 +124,14 @@ namespace Fi2NG.Export2Tiff
 
                 imageOption.HLRandWFViewsFileType = ImageFileType.TIFF;
 
-                // Any value other than 72, 150, 300 or 600 falls back to 300 DPI.
+                // Any value other than 72, 150, 300 or 600 falls back to 300 DPI, and the files
+                // are tagged with that.
                 imageOption.ImageResolution = resolution == "72" ? ImageResolution.DPI_72 :
                                               resolution == "150" ? ImageResolution.DPI_150 :
                                               resolution == "300" ? ImageResolution.DPI_300 :
                                               resolution == "600" ? ImageResolution.DPI_600 :
                                               ImageResolution.DPI_300;
+                if (imageOption.ImageResolution == ImageResolution.DPI_300) { resolution = "300"; }
 
                 imageOption.Zoom = 100;
                 int repeat = 0;
@@ -162,7 +164,13 @@ namespace Fi2NG.Export2Tiff
                     m_inserionPoint = inserionPoint;
                     m_viewScale = viewScale;
                     ChangeImageNames(path, doc, resolution);
-                    WritePrivateTagsToTiff(path, resolution);
+                    // This run's files that were not tagged, also those left under the prefix
+                    // when their rename failed, are shown.
+                    List<string> untagged = WritePrivateTagsToTiff(path, resolution).Where(f => m_viewScale.ContainsKey(Path.GetFileNameWithoutExtension(f)) || Path.GetFileName(f).StartsWith(viewName)).ToList();
+                    if (untagged.Count > 0)
+                    {
+                        Autodesk.Revit.UI.TaskDialog.Show("R", "Images not tagged:\n" + string.Join("\n", untagged));
+                    }
                 }
             }
             catch (Exception e)
@@ -276,7 +284,7 @@ namespace Fi2NG.Export2Tiff
                     float xRes = 300;
                     float yRes = 300;
                     // Both resolutions come from the same text, so the file is tagged with the DPI
-                    // that was requested.
+                    // that the export used.
                     if (!float.TryParse(resolution, out xRes) || !float.TryParse(resolution, out yRes))
                     {
                         errorWrite.Add(image);
@@ -286,8 +294,15 @@ namespace Fi2NG.Export2Tiff
                     // The extender has to be in place before the file is opened so the two custom
                     // tags are known; it is swapped back afterwards.
                     m_parentExtender = Tiff.SetTagExtender(TagExtender);
-                    bool check = WriteTiffWithCustomTags(fileinfo.FullName, xRes, yRes);
-                    Tiff.SetTagExtender(m_parentExtender);
+                    bool check = false;
+                    try
+                    {
+                        check = WriteTiffWithCustomTags(fileinfo.FullName, xRes, yRes);
+                    }
+                    finally
+                    {
+                        Tiff.SetTagExtender(m_parentExtender);
+                    }
                     if (!check)
                     {
                         errorWrite.Add(image);
@@ -345,7 +360,7 @@ namespace Fi2NG.Export2Tiff
             // Opened in append mode so the existing image is kept and only the tags are added.
             using (Tiff input = Tiff.Open(image, "a"))
             {
-                if (image != null)
+                if (input != null)
                 {
                     input.SetDirectory(0);
                     try
