@@ -43,6 +43,7 @@ namespace AddIns.Tests
                     Assert.Equal(new[] { 0, 0, 0, 0, 3.048, 0 }, tif.GetField((TiffTag)33922)[1].ToDoubleArray());
                 }
                 Assert.Contains("Length=9144", File.ReadAllLines(Path.Combine(saved, name + " Fi2TIFF Level 1.taf")));
+                Assert.Contains("XResolution=150", File.ReadAllLines(Path.Combine(saved, name + " Fi2TIFF Level 1.taf")));
             }
             finally
             {

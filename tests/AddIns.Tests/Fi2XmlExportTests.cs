@@ -115,5 +115,60 @@ namespace AddIns.Tests
             Assert.Contains("licens", printed);
             Assert.Empty(Directory.GetFiles(folder));
         }
+
+        /// <summary>
+        /// The 1.22 writers on a hand-built list under a decimal-comma culture: property P1 with two
+        /// buildings, P2 (no owner) whose room has a symbol area and then a BRA area.
+        /// </summary>
+        [Fact]
+        public void WriteXML_WritesEveryPropertyBuildingFloorAndRoomOnce_InTheSchemaNamespace()
+        {
+            var creator = new BeltaRen.CQFi2Xml.CQFi2Creator { Propertyviewitem = "fi2propertyview_006" };
+            var list = creator.lstPropertylist = creator.CreatePropertyList();
+            foreach (var (p, rooms) in new[] { ("P1", new[] { "1", "2" }), ("P2", new[] { "3" }) })
+            {
+                var property = creator.CreateProperty(list);
+                property.Fi2Itemid = p;
+                property.Owner = p == "P1" ? "T" : null;
+                foreach (var r in rooms)
+                {
+                    var structure = creator.Createstructure(property);
+                    var floor = creator.CreateFloor(structure);
+                    var room = creator.CreateRoom(floor);
+                    (structure.Fi2Itemid, floor.Fi2Itemid, room.Fi2Space_ids) = ("S" + r, "F" + r, "R" + r);
+                    structure.Description = floor.Description = floor.Owner = room.Fi2Description = room.Owner = "T";
+                    foreach (var name in p == "P2" ? new[] { BeltaRen.CQFi2Xml.CQFi2Appareaitem.AreaNames.SYMBOL, BeltaRen.CQFi2Xml.CQFi2Appareaitem.AreaNames.BRA } : new BeltaRen.CQFi2Xml.CQFi2Appareaitem.AreaNames[0])
+                    {
+                        var area = creator.CreateArea(room);
+                        (area.AreaName, area.Fi2Itemid, area.Owner) = (name, "ID00001" + (int)name, "T");
+                        area.GeomDefs.Add(new BeltaRen.CQFi2Xml.CQFi2Elementcomponent { Fi2Itemid = "G", OuterCurve = { new BeltaRen.CQFi2Xml.CQFi2Points(1.5, 2, 0) } });
+                    }
+                }
+            }
+            string file = Path.GetTempFileName(), file122 = Path.GetTempFileName();
+            var culture = System.Globalization.CultureInfo.CurrentCulture;
+            System.Globalization.CultureInfo.CurrentCulture = new System.Globalization.CultureInfo("sv-SE");
+            try
+            {
+                list.WriteXML(file);
+                list.WriteXML_v122(file122, "a.tif", "dir", "2024-01-02 10:00", "x", null, null, null);
+            }
+            finally
+            {
+                System.Globalization.CultureInfo.CurrentCulture = culture;
+            }
+
+            var xml = XDocument.Load(file);
+            Assert.Equal("http://www.fi2.se/schemas/1.22", xml.Root.Name.NamespaceName);
+            Assert.Equal(new[] { "P1", "P2" }, Named(xml, "fi2property").Select(e => (string)e.Attribute("id")));
+            Assert.Equal(new[] { "F1", "F2", "F3" }, Named(xml, "fi2floor").Select(e => (string)e.Attribute("id")));
+            Assert.Equal(new[] { "R1", "R2", "R3" }, Named(xml, "fi2space").Select(e => (string)e.Attribute("id")));
+            // The BRA reference stays with the room in the property view, after the symbol's own view.
+            Assert.Equal("BRA", (string)Named(Named(xml, "fi2flooritem").Last(), "fi2itemappareaitem").Single().Attribute("usage"));
+            Assert.Contains("1.5 2 0", Named(xml, "coordinates").Select(c => c.Value));
+            Assert.Equal(new[] { "R1", "R2", "R3" }, Named(XDocument.Load(file122), "fi2space").Select(e => (string)e.Attribute("id")));
+            File.Delete(file);
+            File.Delete(file122);
+        }
     }
 }

@@ -124,12 +124,16 @@ namespace BeltaRen.CQFi2Xml
             {
                 xmlDoc = new XDocument();
                 XElement mainDoc = new XElement("fi2propertymessage",
-                    new XAttribute(XNamespace.Xml + "ns", xmlns6)); xmlDoc.Add(mainDoc);
+                    new XAttribute("xmlns", xmlns6)); xmlDoc.Add(mainDoc);
                 // Elements are created without a namespace, so the plain name "fi2propertymessage"
-                // matches the root.
+                // matches the root. They are put into the schema namespace just before saving.
                 currentElement = xmlDoc.Descendants("fi2propertymessage").FirstOrDefault();
                 WriteFi2MesssageHeader();
                 WriteFi2MessageData();
+                foreach (XElement element in xmlDoc.Descendants().Where(e => e.Name.Namespace == XNamespace.None).ToList())
+                {
+                    element.Name = xmlns6 + element.Name.LocalName;
+                }
                 // FileMode.Create truncates an existing file. Disposing the writer flushes it
                 // before the stream closes.
                 using (FileStream fs = new FileStream(filepath, FileMode.Create))
@@ -260,7 +264,7 @@ namespace BeltaRen.CQFi2Xml
                                     // Non-SYMBOL areas are written only as references under the
                                     // space id. SYMBOL areas get their own fi2propertyview_011
                                     // entry carrying geometry references.
-                                    currentElement = xmlDoc.Descendants("fi2spaceid").Last();
+                                    currentElement = xmlDoc.Descendants("fi2flooritem").Last().Descendants("fi2spaceid").Last();
                                     currentElement.Add( 
                                         new XElement("fi2itemappareaitem", new XAttribute("usage", area.AreaName), new XElement("fi2apparea_id", area.Fi2Itemid)));
                                 }
@@ -306,7 +310,7 @@ namespace BeltaRen.CQFi2Xml
                 currentElement = xmlDoc.Descendants("fi2messagedata").Last();
                 currentElement.Add(new XElement("fi2datalist", new XElement("fi2propertylist")));
 
-                foreach (CQFi2Property property in creator.lstPropertylist.Property)
+                foreach (CQFi2Property property in creator.lstPropertylist.Property.Where(p => p == item))
                 {
                     string Owner = string.Empty;
                     if (!string.IsNullOrEmpty(item.Owner))
@@ -349,7 +353,7 @@ namespace BeltaRen.CQFi2Xml
 
                         );
 
-                    Structure.Floors = structure.Floors;
+                    Structure.Floors.AddRange(structure.Floors);
                 }
 
                 foreach (CQFi2Floor floor in Structure.Floors)
@@ -361,13 +365,13 @@ namespace BeltaRen.CQFi2Xml
                         new XElement("fi2floor", new XAttribute("id", floor.Fi2Itemid),
                         new XElement("fi2spsys_ids", new XElement("fi2_id", new XAttribute("usage", floor.Description), new XAttribute("owner", floor.Owner), floor.Fi2spsys_ids),
                         new XElement("fi2_id", new XAttribute("usage", "GUID"), new XAttribute("owner", floor.Owner), floor.Fi2spsys_sysids)),
-                        new XElement("fi2spsys_sysids", new XElement("fi2_sysid", new XAttribute("usage", "Systemid"), new XAttribute("owner", item.Owner), floor.Fi2spsys_sysids)),
+                        new XElement("fi2spsys_sysids", new XElement("fi2_sysid", new XAttribute("usage", "Systemid"), new XAttribute("owner", item.Owner ?? ""), floor.Fi2spsys_sysids)),
                         new XElement("fi2spsys_class", new XElement("fi2class_code", floor.Fi2spsys_Class))
                         ))
                         );
                     currentElement.Add(new XElement("fi2spacelist"));
 
-                    Floor.Rooms = floor.Rooms;
+                    Floor.Rooms.AddRange(floor.Rooms);
                 }
 
                 foreach (CQFi2Space room in Floor.Rooms)
@@ -377,8 +381,8 @@ namespace BeltaRen.CQFi2Xml
                         new XElement("fi2space", new XAttribute("id", room.Fi2Space_ids),
                         new XElement("fi2space_ids",
                         new XElement("fi2_id", new XAttribute("usage", room.Fi2Description), new XAttribute("owner", room.Owner), room.Fi2Space_sysids),
-                        new XElement("fi2_id", new XAttribute("usage", "GUID"), new XAttribute("owner", item.Owner), room.Fi2Itemid)),
-                        new XElement("fi2space_sysids", new XElement("fi2_sysid", new XAttribute("usage", "Systemid"), new XAttribute("owner", item.Owner), room.Fi2Space_sysids)),
+                        new XElement("fi2_id", new XAttribute("usage", "GUID"), new XAttribute("owner", item.Owner ?? ""), room.Fi2Itemid)),
+                        new XElement("fi2space_sysids", new XElement("fi2_sysid", new XAttribute("usage", "Systemid"), new XAttribute("owner", item.Owner ?? ""), room.Fi2Space_sysids)),
                         new XElement("fi2space_class", new XElement("fi2class_code", room.Fi2Space_Class)),
                         new XElement("fi2space_name", room.Fi2Space_name),
                         new XElement("fi2space_usage", new XElement("fi2class_code", room.Fi2Space_Function)),
@@ -488,7 +492,7 @@ namespace BeltaRen.CQFi2Xml
                                 // each inner curve keeps its own points.
                                 currentElement = xmlDoc.Descendants(xmlns3 + "points").Last();
                                 currentElement.Add(new XElement(xmlns3 + "CartesianPoint",
-                                    new XElement(xmlns3 + "coordinates", Math.Round(curve.X, 2).ToString() + " " + Math.Round(curve.Y, 2).ToString() + " " + Math.Round(curve.Z, 2).ToString())));
+                                    new XElement(xmlns3 + "coordinates", Math.Round(curve.X, 2).ToString(System.Globalization.CultureInfo.InvariantCulture) + " " + Math.Round(curve.Y, 2).ToString(System.Globalization.CultureInfo.InvariantCulture) + " " + Math.Round(curve.Z, 2).ToString(System.Globalization.CultureInfo.InvariantCulture))));
                             }
                         }
 
@@ -507,7 +511,7 @@ namespace BeltaRen.CQFi2Xml
                             // after any innerCurves polylines, so it is the last one.
                             currentElement = xmlDoc.Descendants(xmlns3 + "points").Last();
                             currentElement.Add(new XElement(xmlns3 + "CartesianPoint",
-                                new XElement(xmlns3 + "coordinates", Math.Round(curve.X, 2).ToString() + " " + Math.Round(curve.Y, 2).ToString() + " " + Math.Round(curve.Z, 2).ToString())));
+                                new XElement(xmlns3 + "coordinates", Math.Round(curve.X, 2).ToString(System.Globalization.CultureInfo.InvariantCulture) + " " + Math.Round(curve.Y, 2).ToString(System.Globalization.CultureInfo.InvariantCulture) + " " + Math.Round(curve.Z, 2).ToString(System.Globalization.CultureInfo.InvariantCulture))));
                         }
                     }
                     AppendDefaultElemetns();
@@ -1198,8 +1202,8 @@ namespace BeltaRen.CQFi2Xml
             string FI2DokumentversionArkiveringsdatum,
             string FI2DokumentversionUtgivare)
         {
-            // Any exception here is shown in a dialog and swallowed. The caller still saves the
-            // document in whatever state it had reached.
+            // Any exception here is shown in a dialog and rethrown, so the caller saves no
+            // half-written document.
             try
             {
                 CQFi2Structure Structure = creator.Createstructure();
@@ -1288,7 +1292,7 @@ namespace BeltaRen.CQFi2Xml
                                 new XElement("fi2floor", new XAttribute("id", floor.Fi2Itemid),
                                 new XElement("fi2spsys_ids", new XElement("fi2_id", new XAttribute("usage", floor.Description), new XAttribute("owner", floor.Owner), floor.Fi2spsys_ids),
                                 new XElement("fi2_id", new XAttribute("usage", "GUID"), new XAttribute("owner", floor.Owner), floor.Fi2spsys_sysids)),
-                                new XElement("fi2spsys_sysids", new XElement("fi2_sysid", new XAttribute("usage", "Systemid"), new XAttribute("owner", property.Owner), floor.Fi2spsys_ids)),
+                                new XElement("fi2spsys_sysids", new XElement("fi2_sysid", new XAttribute("usage", "Systemid"), new XAttribute("owner", Owner), floor.Fi2spsys_ids)),
                                 new XElement("fi2spsys_class", new XElement("fi2class_code", floor.Fi2spsys_Class)),
                                 new XElement("fi2spsys_value", new XElement("fi2value_code", "Atemp"),
                                 new XElement("fi2value_value", new XAttribute("unit", "KVM"), Math.Round(((floor.Fi2Atemp) * meterFactor), 2))) //square meter
@@ -1311,8 +1315,8 @@ namespace BeltaRen.CQFi2Xml
                                     new XElement("fi2space", new XAttribute("id", room.Fi2Space_ids),
                                     new XElement("fi2space_ids",
                                     new XElement("fi2_id", new XAttribute("usage", room.Fi2Description), new XAttribute("owner", room.Owner), room.Fi2Space_sysids),
-                                    new XElement("fi2_id", new XAttribute("usage", "GUID"), new XAttribute("owner", property.Owner), room.Fi2Itemid)),
-                                    new XElement("fi2space_sysids", new XElement("fi2_sysid", new XAttribute("usage", "Systemid"), new XAttribute("owner", property.Owner), room.Fi2Space_sysids)),
+                                    new XElement("fi2_id", new XAttribute("usage", "GUID"), new XAttribute("owner", Owner), room.Fi2Itemid)),
+                                    new XElement("fi2space_sysids", new XElement("fi2_sysid", new XAttribute("usage", "Systemid"), new XAttribute("owner", Owner), room.Fi2Space_sysids)),
                                     new XElement("fi2space_class", new XElement("fi2class_code", room.Fi2Space_Class)),
                                     new XElement("fi2space_name", room.Fi2Space_name),
                                     new XElement("fi2space_value", new XElement("fi2value_code", "Department"), new XElement("fi2value_value", room.FI2Space_Department)),
@@ -1384,6 +1388,7 @@ namespace BeltaRen.CQFi2Xml
             catch (Exception ex)
             {
                 Autodesk.Revit.UI.TaskDialog.Show("R", ex.Message + "\nError");
+                throw;
             }
 
         }
@@ -1433,8 +1438,8 @@ namespace BeltaRen.CQFi2Xml
             string FI2DokumentversionUtgivare,
             string FI2DokumentID)
         {
-            // Errors here are reported and swallowed in the same way. The file is still saved with
-            // a partial apparea list.
+            // Errors here are reported and rethrown in the same way, so no file is saved with a
+            // partial apparea list.
             try
             {
                 currentElement = xmlDoc.Descendants("fi2messagedata").Last();
@@ -1558,6 +1563,7 @@ namespace BeltaRen.CQFi2Xml
             catch (Exception ex)
             {
                 Autodesk.Revit.UI.TaskDialog.Show("R", ex.Message + "\nError");
+                throw;
             }
 
         }

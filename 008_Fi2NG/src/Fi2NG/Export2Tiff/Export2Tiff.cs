@@ -27,7 +27,7 @@ namespace Fi2NG.Export2Tiff
 
             // Both the save folder and the .taf file names come from the project file name, so an
             // unsaved project is refused here.
-            if (doc.Title == "") { TaskDialog.Show("Error", "The active project has no Title - please Save the project and try again!"); return Result.Failed; }
+            if (doc.PathName == "") { TaskDialog.Show("Error", "The active project has no Title - please Save the project and try again!"); return Result.Failed; }
 
             if (AnyFi2NGFloorPlanTypes())
             {
@@ -119,7 +119,7 @@ namespace Fi2NG.Export2Tiff
                 }
 
                 string[] lines = {"[RasterDrawingParams]", "Color=7", "Orientation=1",
-                    "XInsertionPoint=" + tafX, "YInsertionPoint=" + tafY, "XScale=" + view.Scale.ToString(), "YScale=" + view.Scale.ToString(), "XResolution="+scale.ToString(), "YResolution="+scale.ToString(),
+                    "XInsertionPoint=" + tafX, "YInsertionPoint=" + tafY, "XScale=" + view.Scale.ToString(), "YScale=" + view.Scale.ToString(), "XResolution="+resolution, "YResolution="+resolution,
                     "Length=" + lengthmm.ToString(), "Width=" + widthmm.ToString(), "Units=5", "Comment=" + "Telsatra Fi2NG (Experimental)" };
                 // StreamWriter overwrites an existing file of the same name, so a re-export
                 // replaces earlier sidecars.

@@ -64,7 +64,7 @@ namespace Fi2NG.Model
                 // The outer shell is the first boundary loop and every later loop is an opening.
                 // Any exception, including a room with no boundary loops, makes the whole result
                 // null.
-                EliminateDuplicatePoints((List<XYZ>)outerShell);
+                outerShell = EliminateDuplicatePoints((List<XYZ>)outerShell);
                 return CreateGeometry(outerShell, innerlist);
             }
             catch
@@ -254,7 +254,7 @@ namespace Fi2NG.Model
                     }
                     else
                     {
-                        prevElem = _doc.GetElement(prevSegment.ElementId) as Wall;
+                        prevElem = _doc.GetElement(prevSegment.ElementId);
                     }
 
                     prevDisplacement = CalculateDisplacement(areaType, prevIntern, prevElem, prevCurve); //displacement of boundary segment
