@@ -190,7 +190,6 @@ Public Class Sender
         ' this collection.
     End Sub
     Public Overridable Sub WriteXml(ByVal writer As System.Xml.XmlWriter)
-        Dim AnotherString As String = "SDFSDF"
     End Sub
     ''' <summary>
     ''' A collection marked XmlElement serializes as repeated fi2reference elements without a
