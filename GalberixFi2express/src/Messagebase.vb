@@ -396,9 +396,7 @@ Public MustInherit Class Messagebase
         events.OnUnreferencedObject = New UnreferencedObjectEventHandler(AddressOf UnreferencedObject)
 
         ' Use the Deserialize method to restore the object's state.
-        Dim messageb As Messagebase = DirectCast(xmlSerializer.Deserialize(tr, events), Messagebase)
-
-        Return messageb
+        Return DirectCast(xmlSerializer.Deserialize(tr, events), Messagebase)
     End Function
 
     Public Shared Sub UnknownElement(ByVal o As Object, ByVal e As XmlElementEventArgs)
