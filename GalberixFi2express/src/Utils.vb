@@ -219,12 +219,12 @@ Public Class Utils
         ms.Seek(0, IO.SeekOrigin.Begin)
         Dim tr As IO.StreamReader = New IO.StreamReader(ms)
 
-        Dim i As String = tr.ReadToEnd
+        Dim xmlText As String = tr.ReadToEnd
         sr.Close()
 
         Dim xmlDoc As New Xml.XmlDocument
-        xmlDoc.LoadXml(i)
-        i = xmlDoc.DocumentElement.OuterXml
+        xmlDoc.LoadXml(xmlText)
+        xmlText = xmlDoc.DocumentElement.OuterXml
 
         Return xmlDoc.DocumentElement
 
@@ -257,10 +257,10 @@ Public Class Utils
                 Dim xs As Xml.Serialization.XmlSerializer = New Xml.Serialization.XmlSerializer(GetType(T), root)
                 xmlSerializers.Add(GetType(T).ToString, xs)
             End If
-            Dim xs2 As Xml.Serialization.XmlSerializer = xmlSerializers(GetType(T).ToString)
+            Dim serializer As Xml.Serialization.XmlSerializer = xmlSerializers(GetType(T).ToString)
             tr = New IO.StringReader(elem.OuterXml)
 
-            Return xs2.Deserialize(tr)
+            Return serializer.Deserialize(tr)
         Catch ex As Exception
             Return Nothing
         Finally
@@ -341,11 +341,11 @@ Public Class Utils
         If Not node Is Nothing Then
             Dim nodeData As String = node.InnerText
             If Not (nodeData Is Nothing) And nodeData <> "" Then
-                Dim outerFi2Version As Double
+                Dim versionNumber As Double
                 ' Parsed as an invariant number and printed back, e.g. 1.30 becomes 1.3, so
                 ' trailing zeros still match the version strings.
-                If Double.TryParse(nodeData, Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, outerFi2Version) Then
-                    nodeData = outerFi2Version.ToString(Globalization.CultureInfo.InvariantCulture)
+                If Double.TryParse(nodeData, Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, versionNumber) Then
+                    nodeData = versionNumber.ToString(Globalization.CultureInfo.InvariantCulture)
                     Return StringToFi2Version(nodeData)
                 End If
             End If
