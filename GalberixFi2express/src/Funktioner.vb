@@ -109,12 +109,12 @@ Public Class Funktioner
 
         Dim fi As New IO.FileInfo(filePath)
 
-        Dim fi2 As System.IO.FileStream = Nothing
+        Dim stream As System.IO.FileStream = Nothing
         Dim binWriter As System.IO.BinaryWriter = Nothing
         Try
             ' An existing file at filePath is overwritten.
-            fi2 = System.IO.File.Create(filePath)
-            binWriter = New System.IO.BinaryWriter(fi2)
+            stream = System.IO.File.Create(filePath)
+            binWriter = New System.IO.BinaryWriter(stream)
             binWriter.Write(imageBytes)
         Catch ex As Exception
             ' The Finally block still runs after this Return, closing the writer before the
@@ -124,8 +124,8 @@ Public Class Funktioner
             If Not binWriter Is Nothing Then
                 binWriter.Close()
             End If
-            If Not fi2 Is Nothing Then
-                fi2.Close()
+            If Not stream Is Nothing Then
+                stream.Close()
             End If
 
         End Try
@@ -138,12 +138,12 @@ Public Class Funktioner
     Public Shared Function FileToBase64(ByVal filePath As String) As String
         Dim fi As New IO.FileInfo(filePath)
 
-        Dim fi2 As System.IO.FileStream = Nothing
+        Dim stream As System.IO.FileStream = Nothing
         Dim binReader As System.IO.BinaryReader = Nothing
 
         Try
-            fi2 = System.IO.File.OpenRead(filePath)
-            binReader = New System.IO.BinaryReader(fi2)
+            stream = System.IO.File.OpenRead(filePath)
+            binReader = New System.IO.BinaryReader(stream)
 
             ' CInt throws for files larger than Integer.MaxValue bytes, and the Catch turns that
             ' into Nothing.
@@ -164,8 +164,8 @@ Public Class Funktioner
             If Not binReader Is Nothing Then
                 binReader.Close()
             End If
-            If Not fi2 Is Nothing Then
-                fi2.Close()
+            If Not stream Is Nothing Then
+                stream.Close()
             End If
 
         End Try
