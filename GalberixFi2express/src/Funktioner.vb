@@ -69,10 +69,9 @@ Public Class Funktioner
         ' The root is named after that step so the serializer accepts each matched node as its
         ' document root.
         Dim xrAtt As New Serialization.XmlRootAttribute(xpathPart)
-        Dim o As New RelationalItem()
         ' The XmlElementAttribute entries on RelationalItem.Item serve as the table from element
         ' name to type.
-        objAttribs = o.GetType().GetProperty("Item").GetCustomAttributes(True)
+        objAttribs = GetType(RelationalItem).GetProperty("Item").GetCustomAttributes(True)
 
         For Each attrib As Object In objAttribs
             If TypeOf attrib Is XmlElementAttribute Then
@@ -90,8 +89,7 @@ Public Class Funktioner
 
         Dim serializer As New XmlSerializer(type, xrAtt)
         For Each node As XmlNode In nodeList
-            Dim object2Add = serializer.Deserialize(New XmlNodeReader(node))
-            result.Add(object2Add)
+            result.Add(serializer.Deserialize(New XmlNodeReader(node)))
         Next
         Return result
     End Function
@@ -154,8 +152,7 @@ Public Class Funktioner
             ' is Nothing.
             If bytesRead = fi.Length Then
 
-                Dim base64 As String = Convert.ToBase64String(buffer)
-                Return base64
+                Return Convert.ToBase64String(buffer)
             End If
 
         Catch ex As Exception
