@@ -21,13 +21,13 @@ Public Class Polygon
         ' ReadXml stores raw XML only while this flag is True, so it is cleared for the nested
         ' deserialization and restored afterwards.
         DelayedDeserialization = False
-        Dim o = Utils.DeserializeFi2Element(Of Polygon)(Me.fi2docElement, Me.fi2docElement.Name)
+        Dim parsed = Utils.DeserializeFi2Element(Of Polygon)(Me.fi2docElement, Me.fi2docElement.Name)
         DelayedDeserialization = True
         ' This must be cleared before the assignments below, because the setters call
         ' DeserializeMe while it is set.
         Me.fi2docElement = Nothing
-        Me.Vertices = o.Vertices
-        Me.Interferences = o.Interferences
+        Me.Vertices = parsed.Vertices
+        Me.Interferences = parsed.Interferences
     End Sub
 
     <Fi2CollectionAttribute("", "fi2vertex")> _
