@@ -65,8 +65,8 @@ Public Class AreaCollection
     ''' Returns the added Area so the caller can fill in the remaining fields.
     ''' </summary>
     Public Overloads Function Add(ByVal code As String, ByVal value As Decimal, Optional ByVal unit As String = Nothing) As Area
-        Dim tv As New Area(code, value, unit)
-        MyBase.Add(tv)
-        Return tv
+        Dim area As New Area(code, value, unit)
+        MyBase.Add(area)
+        Return area
     End Function
 End Class
