@@ -466,7 +466,7 @@ Public Class IndicatorType
        ''' VB runs field initializers right after MyBase.New(), so this Partner already exists when
        ''' either constructor body runs, and New(name) can set FullName on it at once.
        ''' </summary>
-       Private fi2actor As New Partner
+       Private fi2actor_partnerField As New Partner
        Private fi2roles As New ClassCollection
 
        ''' <summary>
@@ -483,17 +483,17 @@ Public Class IndicatorType
        ''' </summary>
        Public Sub New(ByVal name As String)
            MyBase.New()
-           fi2actor.FullName = name
+           fi2actor_partnerField.FullName = name
        End Sub
 
 
        <System.Xml.Serialization.XmlElementAttribute("fi2actor_partner"), Fi2ElementAttribute("partner")> _
        Public Property ActorPartner() As Partner
            Get
-               Return Me.fi2actor
+               Return Me.fi2actor_partnerField
            End Get
            Set(ByVal value As Partner)
-               Me.fi2actor = value
+               Me.fi2actor_partnerField = value
            End Set
        End Property
 
