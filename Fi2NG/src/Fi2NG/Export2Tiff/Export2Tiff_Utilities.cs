@@ -19,12 +19,12 @@ namespace Fi2NG.Export2Tiff
     public class Export2Tiff_Utilities
     {
         // Custom Revit TIFF tags
-        private const TiffTag Scale = (TiffTag)33550;
+        private const TiffTag Scale = TiffTag.GEOTIFF_MODELPIXELSCALETAG;
         /// <summary>
         /// Tags 33550 and 33922 are named ModelPixelScaleTag and ModelTiepointTag in TagExtender
         /// below; both hold doubles.
         /// </summary>
-        private const TiffTag TiePoint = (TiffTag)33922;
+        private const TiffTag TiePoint = TiffTag.GEOTIFF_MODELTIEPOINTTAG;
 
         /// <summary>
         /// Holds the extender that was registered before ours so TagExtender can chain to it and
