@@ -71,7 +71,7 @@ namespace Fi2NG.Export2Tiff
                         // Only the view name goes into the keys, so this value does not reach the
                         // maps or the renamed files.
                         viewtype = Enum.GetName(typeof(ViewType), view.ViewType).Replace("Plan", " Plan").Replace("Detail", "Detail View");
-                        viewname = view.Name.ToString();
+                        viewname = view.Name;
                         double maxX = view.CropBox.Max.X;
                         // Of the four corners only minX and maxY are used; both are scaled from
                         // feet to millimetres (1 ft = 304.8 mm), e.g. 10 ft becomes 3048.
@@ -376,8 +376,8 @@ namespace Fi2NG.Export2Tiff
                         input.SetField(TiffTag.XRESOLUTION, xRes);
                         input.SetField(TiffTag.YRESOLUTION, yRes);
 
-                        input.SetField(Scale, (int)3, (double[])pixelSizes);
-                        input.SetField(TiePoint, (int)6, (double[])tiePoint);
+                        input.SetField(Scale, 3, pixelSizes);
+                        input.SetField(TiePoint, 6, tiePoint);
                     }
                     catch (Exception e)
                     {
