@@ -322,12 +322,6 @@ namespace Fi2NG.Export2Tiff
             double scale = 50;
             string trimmedName = Path.GetFileNameWithoutExtension(image);
 
-            string ss = "";
-            foreach (string f in m_viewScale.Keys)
-            {
-                ss = ss + f.ToString() + '\n';
-            }
-
             if (m_viewScale.ContainsKey(trimmedName))
             {
                 scale = m_viewScale[trimmedName];
