@@ -43,7 +43,7 @@ namespace Fi2NG.Export2Tiff
         /// Prefix given to every exported file so the rename step can pick out this run's images by
         /// pattern.
         /// </summary>
-        const string viewName = "D6DCA04D4C9747E98C0312879A54ACBC";
+        const string exportPrefix = "D6DCA04D4C9747E98C0312879A54ACBC";
         /// <summary>
         /// Returns the views whose crop box or name could not be read; the list is emptied when the
         /// export itself fails.
@@ -56,7 +56,7 @@ namespace Fi2NG.Export2Tiff
             string path = savePath;
             // Revit builds each file name from this path plus view type and view name, separated
             // by " - ".
-            savePath = savePath + '\\' + viewName;
+            savePath = savePath + '\\' + exportPrefix;
             bool done = false;
             try
             {
@@ -166,7 +166,7 @@ namespace Fi2NG.Export2Tiff
                     ChangeImageNames(path, doc, resolution);
                     // This run's files that were not tagged, also those left under the prefix
                     // when their rename failed, are shown.
-                    List<string> untagged = WritePrivateTagsToTiff(path, resolution).Where(f => m_viewScale.ContainsKey(Path.GetFileNameWithoutExtension(f)) || Path.GetFileName(f).StartsWith(viewName)).ToList();
+                    List<string> untagged = WritePrivateTagsToTiff(path, resolution).Where(f => m_viewScale.ContainsKey(Path.GetFileNameWithoutExtension(f)) || Path.GetFileName(f).StartsWith(exportPrefix)).ToList();
                     if (untagged.Count > 0)
                     {
                         Autodesk.Revit.UI.TaskDialog.Show("R", "Images not tagged:\n" + string.Join("\n", untagged));
@@ -187,7 +187,7 @@ namespace Fi2NG.Export2Tiff
 
             // The name is split on " - "; the second part is placed at the end of the new name and
             // everything from the third part on is taken as the view name.
-            foreach (string image in Directory.GetFiles(directory, viewName + "*.tif"))
+            foreach (string image in Directory.GetFiles(directory, exportPrefix + "*.tif"))
             {
                 try
                 {
@@ -230,7 +230,7 @@ namespace Fi2NG.Export2Tiff
 
             // Picks only files carrying this run's prefix, so other TIFFs in the folder are not
             // renamed.
-            foreach (string image in Directory.GetFiles(directory, viewName + "*.tif"))
+            foreach (string image in Directory.GetFiles(directory, exportPrefix + "*.tif"))
             {
                 try
                 {
