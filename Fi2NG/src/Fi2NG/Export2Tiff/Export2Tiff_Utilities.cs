@@ -294,16 +294,16 @@ namespace Fi2NG.Export2Tiff
                     // The extender has to be in place before the file is opened so the two custom
                     // tags are known; it is swapped back afterwards.
                     m_parentExtender = Tiff.SetTagExtender(TagExtender);
-                    bool check = false;
+                    bool tagged = false;
                     try
                     {
-                        check = WriteTiffWithCustomTags(fileinfo.FullName, xRes, yRes);
+                        tagged = WriteTiffWithCustomTags(fileinfo.FullName, xRes, yRes);
                     }
                     finally
                     {
                         Tiff.SetTagExtender(m_parentExtender);
                     }
-                    if (!check)
+                    if (!tagged)
                     {
                         errorWrite.Add(image);
                     }
