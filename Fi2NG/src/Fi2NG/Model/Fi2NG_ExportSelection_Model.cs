@@ -41,12 +41,12 @@ namespace Fi2NG.Model
 
         public Fi2NG_ExportSelection_Model(IList<int> roomCounts, string path, IList<Autodesk.Revit.DB.Level> _levels,string _phasename, Classes.ExportOptions.ExportOrientation exportOrientation, Classes.ExportOptions.ExportFormat exportFormat) { 
             doc = Classes.ConfigurationManager.doc;
-            var path2 = path + "\\" + Path.GetFileNameWithoutExtension(doc.PathName);
+            var filePrefix = path + "\\" + Path.GetFileNameWithoutExtension(doc.PathName);
             // The caller's list is kept by reference, so the Clear and Add calls in button_close
             // and button_export change that same list; the caller reads the picked floors from it
             // after the dialog closes.
             selectedlevels = _levels;
-            fill_levels2export(_levels, roomCounts, path2, _phasename);
+            fill_levels2export(_levels, roomCounts, filePrefix, _phasename);
             switch (exportOrientation)
             {
                 case Classes.ExportOptions.ExportOrientation.ProjectNorth:
@@ -92,7 +92,7 @@ namespace Fi2NG.Model
             levels2export.Clear();
             // roomCounts is indexed in step with levels, so it must hold at least one count per
             // level and in the same order, or the indexer throws.
-            int z = 0;
+            int index = 0;
             foreach (Autodesk.Revit.DB.Level level in levels) {
                 Level2Export l2e = new Level2Export();
                 l2e.Selected = true;
@@ -106,7 +106,7 @@ namespace Fi2NG.Model
                 }
                 l2e.Name = lname;
                 l2e.Level = level;
-                l2e.Count = roomCounts[z++].ToString() + " Rooms";
+                l2e.Count = roomCounts[index++].ToString() + " Rooms";
                 // The file name is built as "<folder>\<model name> <level> <phase>.xml", for
                 // example "C:\out\Tower L1 New.xml".
                 string outfname = path + " " + lname + " " + _phasename + ".xml";
