@@ -17,9 +17,9 @@ Public Class Classlist
     ''' </summary>
     Public Shared Function Load(ByVal listId As String) As List
         If Not cache.ContainsKey(listId) Then
-            Dim newValuelist As List = List.Load(listId, ListType.Classlist)
-            If newValuelist Is Nothing Then Return Nothing
-            cache.Add(listId, newValuelist)
+            Dim newClasslist As List = List.Load(listId, ListType.Classlist)
+            If newClasslist Is Nothing Then Return Nothing
+            cache.Add(listId, newClasslist)
         End If
         Return cache.Item(listId)
     End Function
