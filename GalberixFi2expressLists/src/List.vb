@@ -238,13 +238,12 @@ Public Class List
     End Function
 
     Public Shared Function Load(ByVal listUri As Uri) As List
-        Dim x As New XmlSerializer(GetType(List))
+        Dim xs As New XmlSerializer(GetType(List))
         ' AbsoluteUri lets XmlTextReader open web and file addresses alike.
-        Using read As New XmlTextReader(listUri.AbsoluteUri)
+        Using reader As New XmlTextReader(listUri.AbsoluteUri)
             ' A DOCTYPE is skipped rather than processed, so no external DTD is fetched.
-            read.DtdProcessing = DtdProcessing.Ignore
-            Dim c As List = CType(x.Deserialize(read), List)
-            Return c
+            reader.DtdProcessing = DtdProcessing.Ignore
+            Return CType(xs.Deserialize(reader), List)
         End Using
     End Function
 #End Region
