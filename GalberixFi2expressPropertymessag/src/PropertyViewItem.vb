@@ -660,12 +660,9 @@ Partial Public Class UntypedViewItem
         writer.WriteAttributeString("itemtype", Me.ItemType.Name)
         Extra.WriteOptionalAttribute(writer, "id", Me.IdAttribute)
 
-        Dim lowerCase = Me.ItemType.Name.ToLower
-        Dim tagName = "fi2" & lowerCase & "id"
-        tagName = "fi2untypeditemid"
         ' Every untyped item writes its identification under fi2untypeditemid, whatever its
         ' type.
-        writer.WriteStartElement(tagName)
+        writer.WriteStartElement("fi2untypeditemid")
         Me.Identification.WriteXml(writer)
         writer.WriteEndElement()
 
