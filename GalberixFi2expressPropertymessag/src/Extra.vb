@@ -67,9 +67,7 @@ Public Module Extra
                 If TypeOf item Is UntypedViewItem Then
                     elementName = "fi2untypeditem"
                 Else
-                    Dim itemType = item.ItemType
-                    Dim lowerCase = itemType.Name.ToLower
-                    elementName = "fi2" & lowerCase & "item"
+                    elementName = "fi2" & item.ItemType.Name.ToLower & "item"
                 End If
 
                 .WriteStartElement(elementName)

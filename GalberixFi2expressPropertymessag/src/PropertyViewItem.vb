@@ -242,8 +242,7 @@ Partial Public Class ViewItem
         Extra.WriteOptionalAttribute(writer, "id", Me.IdAttribute)
 
         ' Example: a type named Building gives the tag fi2buildingid.
-        Dim lowerCase = mItemType.Name.ToLower
-        Dim tagName = "fi2" & lowerCase & "id"
+        Dim tagName = "fi2" & mItemType.Name.ToLower & "id"
         writer.WriteStartElement(tagName)
         mIdentification.WriteXml(writer)
         writer.WriteEndElement()
