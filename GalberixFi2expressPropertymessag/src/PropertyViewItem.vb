@@ -559,9 +559,9 @@ Partial Public Class ItemIdentification
             Me.fi2itemidField = .ReadElementString("fi2itemid")
             'skip two element the start- and end tag of appareaitem
             While .MoveToContent = Xml.XmlNodeType.Element And .LocalName = "fi2itemappareaitem"
-                Dim appitem1 As New ItemAppareaItem
-                appitem1.ReadXml(reader)
-                fi2itemappareaitemField.Add(appitem1)
+                Dim appitem As New ItemAppareaItem
+                appitem.ReadXml(reader)
+                fi2itemappareaitemField.Add(appitem)
                 ' ItemAppareaItem.ReadXml stops on its own end tag. That tag is consumed here so
                 ' MoveToContent sees the next sibling.
                 If reader.NodeType = Xml.XmlNodeType.EndElement Then
@@ -605,9 +605,9 @@ Partial Public Class ItemIdentification
                 .WriteEndElement()
             Next
 
-            For Each otem As ViewId In fi2viewidField
+            For Each viewid As ViewId In fi2viewidField
                 .WriteStartElement("fi2viewid")
-                otem.WriteXml(writer)
+                viewid.WriteXml(writer)
                 .WriteEndElement()
             Next
         End With
