@@ -20,7 +20,7 @@ Public Class ViewCollection
         Else
             Dim name As String = "galberix.fi2express.propertymessage.propertyview" & number.ToString("000")
             Dim viewType = Type.GetType(name, True, True)
-            newView = CType(((viewType.Assembly).CreateInstance(viewType.FullName)), View)
+            newView = CType(viewType.Assembly.CreateInstance(viewType.FullName), View)
         End If
 
         Add(newView)
