@@ -104,7 +104,7 @@ namespace Imported_Styles_Manager
             return panel;
         }
 
-        public Result OnShutdown(UIControlledApplication a)
+        public Result OnShutdown(UIControlledApplication application)
         {
             return Result.Succeeded;
         }
