@@ -18,15 +18,15 @@ namespace Imported_Styles_Manager
 
         public Result OnStartup(UIControlledApplication application)
         {
-            PushButtonData InternalLinkManager = new PushButtonData("Imported Styles Manager", "Manage\nImported Styles", AddInPath, "Imported_Styles_Manager.ISM_Application");
+            PushButtonData stylesManagerButton = new PushButtonData("Imported Styles Manager", "Manage\nImported Styles", AddInPath, "Imported_Styles_Manager.ISM_Application");
             // The icon file must sit in the same folder as the add-in assembly, otherwise building
             // the image fails during startup.
-            InternalLinkManager.LargeImage = new System.Windows.Media.Imaging.BitmapImage(new System.Uri(Path.Combine(ButtonIconsFolder, "Imported Styles Manager.png"), UriKind.Absolute));
+            stylesManagerButton.LargeImage = new System.Windows.Media.Imaging.BitmapImage(new System.Uri(Path.Combine(ButtonIconsFolder, "Imported Styles Manager.png"), UriKind.Absolute));
 
 
             IList<PushButtonData> pushButtonDatas = new List<PushButtonData>()
             {
-                InternalLinkManager
+                stylesManagerButton
             };
 
             bool newtabcreated = true;
