@@ -51,7 +51,7 @@ namespace Imported_Styles_Manager
             // assemblies to load before the XAML needs them.
             MaterialDesignColors.Hue dummy2 = new MaterialDesignColors.Hue("Dummy", Colors.Black, Colors.White);
             MaterialDesignThemes.Wpf.ColorZoneAssist.SetMode(new System.Windows.Controls.GroupBox(), MaterialDesignThemes.Wpf.ColorZoneMode.Standard);
-            MaterialDesignColors.Hue name = new MaterialDesignColors.Hue("name", System.Windows.Media.Color.FromArgb(0x01, 0x02, 0x03, 0x04), System.Windows.Media.Color.FromArgb(0x01, 0x05, 0x06, 0x07));
+            MaterialDesignColors.Hue dummy3 = new MaterialDesignColors.Hue("name", System.Windows.Media.Color.FromArgb(0x01, 0x02, 0x03, 0x04), System.Windows.Media.Color.FromArgb(0x01, 0x05, 0x06, 0x07));
         }
     }
 }
