@@ -131,7 +131,7 @@ namespace Imported_Styles_Manager
         /// </summary>
         public static PlanarFace get_top_planeface(FaceArray faces)
         {
-            PlanarFace faceList = null;
+            PlanarFace top_face = null;
 
 
             foreach (RevitAPI.Face i in faces)
@@ -150,7 +150,7 @@ namespace Imported_Styles_Manager
                 }
             }
 
-            return faceList;
+            return top_face;
         }
 
         /// <summary>
