@@ -34,14 +34,14 @@ namespace Imported_Styles_Manager
             }
 
             //alle viewtemplates
-            IList<Autodesk.Revit.DB.View> viewtemplates = Utilities.getElements_of_category(BuiltInCategory.OST_Views, linkdoc).Cast<Autodesk.Revit.DB.View>().Where(v => v.IsTemplate).ToList();
-            List<Autodesk.Revit.DB.View> viewtemplates2 = Utilities.getElements_of_category(BuiltInCategory.OST_Views, doc).Cast<Autodesk.Revit.DB.View>().Where(v => v.IsTemplate).ToList();
+            IList<Autodesk.Revit.DB.View> viewtemplates_link = Utilities.getElements_of_category(BuiltInCategory.OST_Views, linkdoc).Cast<Autodesk.Revit.DB.View>().Where(v => v.IsTemplate).ToList();
+            List<Autodesk.Revit.DB.View> viewtemplates_host = Utilities.getElements_of_category(BuiltInCategory.OST_Views, doc).Cast<Autodesk.Revit.DB.View>().Where(v => v.IsTemplate).ToList();
 
             //das eine viewtemplate
-            Autodesk.Revit.DB.View viewtemplate_link = viewtemplates.FirstOrDefault(v => v.Name == "NV Plan - 1_50 Snitt");
+            Autodesk.Revit.DB.View viewtemplate_link = viewtemplates_link.FirstOrDefault(v => v.Name == "NV Plan - 1_50 Snitt");
             // Both lookups give null when no template has this name.
-            Autodesk.Revit.DB.View viewtemplate2 = viewtemplates2.FirstOrDefault(v => v.Name == "NV Plan - 1_50 Snitt");
-            if (viewtemplate_link == null || viewtemplate2 == null)
+            Autodesk.Revit.DB.View viewtemplate_host = viewtemplates_host.FirstOrDefault(v => v.Name == "NV Plan - 1_50 Snitt");
+            if (viewtemplate_link == null || viewtemplate_host == null)
             {
                 message = "No view template \"NV Plan - 1_50 Snitt\" in " + (viewtemplate_link == null ? linkdoc.PathName : doc.PathName);
                 return Result.Failed;
@@ -52,7 +52,7 @@ namespace Imported_Styles_Manager
 
             //Hat das Viewtemplate Überschreibungen für die Kategorie Tür
             OverrideGraphicSettings gs1 = viewtemplate_link.GetCategoryOverrides(linkdoc.Settings.Categories.get_Item(BuiltInCategory.OST_Doors).Id);
-            OverrideGraphicSettings gs2 = viewtemplate2.GetCategoryOverrides(doc.Settings.Categories.get_Item(BuiltInCategory.OST_Doors).Id);
+            OverrideGraphicSettings gs2 = viewtemplate_host.GetCategoryOverrides(doc.Settings.Categories.get_Item(BuiltInCategory.OST_Doors).Id);
 
             String colorstring1 = "By Category";
             String colorstring2 = "By Category";
