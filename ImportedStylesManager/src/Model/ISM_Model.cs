@@ -809,9 +809,9 @@ namespace Imported_Styles_Manager.Model
                 // overrides would be shadowed by it.
                 if (!active_view.ViewTemplateId.Equals(ElementId.InvalidElementId))
                 {
-                    var av = (doc.GetElement(active_view.ViewTemplateId) as Autodesk.Revit.DB.View);
+                    var view_template = (doc.GetElement(active_view.ViewTemplateId) as Autodesk.Revit.DB.View);
 
-                    apply_to_view(av, "ISM - Apply to View Template");
+                    apply_to_view(view_template, "ISM - Apply to View Template");
                 }
                 else
                 {
