@@ -458,7 +458,7 @@ namespace Imported_Styles_Manager.Model
             cadstyle.LinkTypes.Add(cadLinkType.Id);
             // ImportName collects one import per line; the first part comes from the category name
             // and later parts from the type name.
-            cadstyle.ImportName = cadstyle.ImportName = cadstyle.ImportName + "\n" + cadLinkType.Name;
+            cadstyle.ImportName = cadstyle.ImportName + "\n" + cadLinkType.Name;
 
             GfxSetting gfx = cadstyle.ObjectStyle;
 
