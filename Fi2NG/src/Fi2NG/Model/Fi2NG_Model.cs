@@ -250,7 +250,7 @@ namespace Fi2NG.Model
         /// such as x =&gt; x.GUID. The expression body must be a plain property access, otherwise
         /// the casts to MemberExpression and PropertyInfo throw.
         /// </summary>
-        private void set_string_xml_parameter<Fi2Room>(string parameterTag, Element element, Fi2Room target, Expression<Func<Fi2Room, string>> outExpr)
+        private void set_string_xml_parameter<TTarget>(string parameterTag, Element element, TTarget target, Expression<Func<TTarget, string>> outExpr)
         {
             var confParam = ConfigurationManager.standardParameters.FirstOrDefault(p => p.Tag == parameterTag);
             var memberExpression = (MemberExpression)outExpr.Body;
@@ -283,7 +283,7 @@ namespace Fi2NG.Model
         /// Yes/no parameters are stored as integers, and only the value 1 counts as true. A missing
         /// parameter, a missing mapping or any other value gives false.
         /// </summary>
-        private void set_bool_xml_parameter<Fi2Room>(string parameterTag, Element element, Fi2Room target, Expression<Func<Fi2Room, bool>> outExpr)
+        private void set_bool_xml_parameter<TTarget>(string parameterTag, Element element, TTarget target, Expression<Func<TTarget, bool>> outExpr)
         {
             var confParam = ConfigurationManager.standardParameters.FirstOrDefault(p => p.Tag == parameterTag);
             var memberExpression = (MemberExpression)outExpr.Body;
