@@ -399,9 +399,9 @@ namespace Fi2NG.Model
                                 if ((space_guid != null && space_guid.Length > 0) && (preview_areaclass != null && preview_areaclass.Length > 0))
                                 {
                                     
-                                    var planid = view.get_Parameter(BuiltInParameter.VIEW_PHASE);
+                                    var param_phase = view.get_Parameter(BuiltInParameter.VIEW_PHASE);
 
-                                    if (planid != null)
+                                    if (param_phase != null)
                                     {
                                         var newPreview = new PreviewRegion();
                                         newPreview.Id = e.Id;
@@ -411,7 +411,7 @@ namespace Fi2NG.Model
                                         newPreview.Area = e.get_Parameter(BuiltInParameter.HOST_AREA_COMPUTED).AsDouble();
                                         newPreview.AreaClass = parameter_areaclass.AsString();
                                         newPreview.GUID = parameter_guid.AsString();
-                                        newPreview.PhaseId = planid.AsElementId();
+                                        newPreview.PhaseId = param_phase.AsElementId();
                                         previewRegions.Add(newPreview);
                                     }
                                 }
@@ -839,8 +839,8 @@ namespace Fi2NG.Model
                                 // 40 and 25 on a level give 65, and a non-ATemp room of 10 is left
                                 // out.
                                 var level_a = level_group.Where(r => r.ATemp).Sum(r => r.BRA);
-                                var room = ConfigurationManager.doc.GetElement(level_group.First().LevelId);
-                                var param_levela = room.LookupParameter(ConfigurationManager.standardParameters.FirstOrDefault(x => x.Tag == "LevelATemp").ParameterName);
+                                var level = ConfigurationManager.doc.GetElement(level_group.First().LevelId);
+                                var param_levela = level.LookupParameter(ConfigurationManager.standardParameters.FirstOrDefault(x => x.Tag == "LevelATemp").ParameterName);
                                 if (param_levela != null)
                                 {
                                     param_levela.Set(level_a);
@@ -1240,20 +1240,20 @@ namespace Fi2NG.Model
                         if (vftlist.Where(x => x.Name == "Fi2BTA").Count() == 0)
                         {
                             var item = vftlist[0].Duplicate("Fi2BTA");
-                            var param_typename = item.get_Parameter(BuiltInParameter.DEFAULT_VIEW_TEMPLATE);
-                            param_typename.Set(ElementId.InvalidElementId);
+                            var param_viewtemplate = item.get_Parameter(BuiltInParameter.DEFAULT_VIEW_TEMPLATE);
+                            param_viewtemplate.Set(ElementId.InvalidElementId);
                         }
                         if (vftlist.Where(x => x.Name == "Fi2BRA").Count() == 0)
                         {
                             var item = vftlist[0].Duplicate("Fi2BRA");
-                            var param_typename = item.get_Parameter(BuiltInParameter.DEFAULT_VIEW_TEMPLATE);
-                            param_typename.Set(ElementId.InvalidElementId);
+                            var param_viewtemplate = item.get_Parameter(BuiltInParameter.DEFAULT_VIEW_TEMPLATE);
+                            param_viewtemplate.Set(ElementId.InvalidElementId);
                         }
                         if (vftlist.Where(x => x.Name == "Fi2NTA").Count() == 0)
                         {
                             var item = vftlist[0].Duplicate("Fi2NTA");
-                            var param_typename = item.get_Parameter(BuiltInParameter.DEFAULT_VIEW_TEMPLATE);
-                            param_typename.Set(ElementId.InvalidElementId);
+                            var param_viewtemplate = item.get_Parameter(BuiltInParameter.DEFAULT_VIEW_TEMPLATE);
+                            param_viewtemplate.Set(ElementId.InvalidElementId);
                         }
 
                         if (TransactionStatus.Committed != t.Commit()) { TaskDialog.Show("Failure", "Could Not Create Plan Views!"); }
