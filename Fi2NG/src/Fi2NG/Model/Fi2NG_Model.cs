@@ -1018,18 +1018,18 @@ namespace Fi2NG.Model
                 }
                 else 
                 {
-                    var last_curve = curveLoopList.First();
+                    var loop = curveLoopList.First();
 
                     // Closes the gap between the last and first curve with a straight line, but
                     // only when the gap is longer than ShortCurveTolerance. A shorter line cannot
                     // be created.
-                    if (last_curve.Last().GetEndPoint(1).DistanceTo(last_curve.First().GetEndPoint(0)) > ConfigurationManager.uiApp.Application.ShortCurveTolerance) 
+                    if (loop.Last().GetEndPoint(1).DistanceTo(loop.First().GetEndPoint(0)) > ConfigurationManager.uiApp.Application.ShortCurveTolerance) 
                     {
-                        var new_line = Autodesk.Revit.DB.Line.CreateBound(last_curve.Last().GetEndPoint(1), last_curve.First().GetEndPoint(0));
-                        last_curve.Append(new_line);
+                        var new_line = Autodesk.Revit.DB.Line.CreateBound(loop.Last().GetEndPoint(1), loop.First().GetEndPoint(0));
+                        loop.Append(new_line);
                     }
 
-                    if (!last_curve.IsOpen())
+                    if (!loop.IsOpen())
                     {
                         try
                         {
@@ -1094,7 +1094,7 @@ namespace Fi2NG.Model
         private PathGeometry cut_away_BRA(PathGeometry room_pg, Fi2Room fi2Room, ViewPlan viewplan)
         {
             
-            PathGeometry wall_cut_pg = new PathGeometry();
+            PathGeometry other_zones_pg = new PathGeometry();
 
 
             // This reads all_fi2rooms, so rooms hidden by the current filters are subtracted as
@@ -1106,7 +1106,7 @@ namespace Fi2NG.Model
                     fi2r.XLAPathGeometry = Albenix_Utilities.GetRoomSolids(ConfigurationManager.doc, fi2r, Albenix_Utilities.XmlAreaType.XLA);
                 }
 
-                wall_cut_pg = Geometry.Combine(wall_cut_pg, fi2r.XLAPathGeometry, GeometryCombineMode.Union, null);
+                other_zones_pg = Geometry.Combine(other_zones_pg, fi2r.XLAPathGeometry, GeometryCombineMode.Union, null);
             }
 
 
@@ -1164,8 +1164,8 @@ namespace Fi2NG.Model
 
                 if (wall_polygon.Count > 2)
                 {
-                    var rm = Albenix_Utilities.CreateGeometry(wall_polygon, new List<IList<XYZ>>());
-                    room_pg = Geometry.Combine(room_pg, rm, GeometryCombineMode.Exclude, null);
+                    var wall_pg = Albenix_Utilities.CreateGeometry(wall_polygon, new List<IList<XYZ>>());
+                    room_pg = Geometry.Combine(room_pg, wall_pg, GeometryCombineMode.Exclude, null);
 
               
                 }
@@ -1173,7 +1173,7 @@ namespace Fi2NG.Model
 
             }
 
-            room_pg = Geometry.Combine(room_pg, wall_cut_pg, GeometryCombineMode.Exclude, null);
+            room_pg = Geometry.Combine(room_pg, other_zones_pg, GeometryCombineMode.Exclude, null);
 
             return room_pg; //clipped
         }
@@ -1195,16 +1195,16 @@ namespace Fi2NG.Model
 
             var items = col.OfClass(typeof(FilledRegionType)).ToElements();
 
-            var x = items.FirstOrDefault(e => e.Name == "FI2 Preview Region") as FilledRegionType;
+            var hatchType = items.FirstOrDefault(e => e.Name == "FI2 Preview Region") as FilledRegionType;
 
-            if (x == null)
+            if (hatchType == null)
             {
-                x = (items.First() as FilledRegionType).Duplicate("FI2 Preview Region") as FilledRegionType;
-                x.ForegroundPatternColor = new global::Autodesk.Revit.DB.Color(0, 255, 0);
-                x.IsMasking = false;
+                hatchType = (items.First() as FilledRegionType).Duplicate("FI2 Preview Region") as FilledRegionType;
+                hatchType.ForegroundPatternColor = new global::Autodesk.Revit.DB.Color(0, 255, 0);
+                hatchType.IsMasking = false;
 
             }
-            return x;
+            return hatchType;
         }
         private TextNoteType get_text_type()
         {
@@ -1283,19 +1283,19 @@ namespace Fi2NG.Model
         /// </summary>
         private ElementId GetCreatePhaseFilter()
         {
-            PhaseFilter phaseFilter1 = Utilities.get_elements_of_class(typeof(PhaseFilter), ConfigurationManager.doc).Where(p => p.Name == "Fi2").FirstOrDefault() as PhaseFilter;
+            PhaseFilter phaseFilter = Utilities.get_elements_of_class(typeof(PhaseFilter), ConfigurationManager.doc).Where(p => p.Name == "Fi2").FirstOrDefault() as PhaseFilter;
 
-            if (phaseFilter1 == null)
+            if (phaseFilter == null)
             {
-                phaseFilter1 = PhaseFilter.Create(ConfigurationManager.doc, "Fi2");
+                phaseFilter = PhaseFilter.Create(ConfigurationManager.doc, "Fi2");
 
-                phaseFilter1.SetPhaseStatusPresentation(ElementOnPhaseStatus.New, PhaseStatusPresentation.ShowByCategory); // SHOW BY CATEGORY
-                phaseFilter1.SetPhaseStatusPresentation(ElementOnPhaseStatus.Existing, PhaseStatusPresentation.ShowByCategory); // SHOW BY CATEGORY
-                phaseFilter1.SetPhaseStatusPresentation(ElementOnPhaseStatus.Demolished, PhaseStatusPresentation.NotDisplayed); // DON'T SHOW
-                phaseFilter1.SetPhaseStatusPresentation(ElementOnPhaseStatus.Temporary, PhaseStatusPresentation.NotDisplayed); // DON'T SHOW
+                phaseFilter.SetPhaseStatusPresentation(ElementOnPhaseStatus.New, PhaseStatusPresentation.ShowByCategory); // SHOW BY CATEGORY
+                phaseFilter.SetPhaseStatusPresentation(ElementOnPhaseStatus.Existing, PhaseStatusPresentation.ShowByCategory); // SHOW BY CATEGORY
+                phaseFilter.SetPhaseStatusPresentation(ElementOnPhaseStatus.Demolished, PhaseStatusPresentation.NotDisplayed); // DON'T SHOW
+                phaseFilter.SetPhaseStatusPresentation(ElementOnPhaseStatus.Temporary, PhaseStatusPresentation.NotDisplayed); // DON'T SHOW
             }
 
-            return phaseFilter1.Id;
+            return phaseFilter.Id;
 
         }
       
@@ -1306,16 +1306,16 @@ namespace Fi2NG.Model
         /// </summary>
         private void CreateFloorPlanByAreaType(ElementId viewFamilyTypeId, ElementId levelId, ElementId phaseId, ElementId phaseFilterId)
         {
-            ViewPlan fEle = ViewPlan.Create(ConfigurationManager.doc, viewFamilyTypeId, levelId);
+            ViewPlan viewPlan = ViewPlan.Create(ConfigurationManager.doc, viewFamilyTypeId, levelId);
 
             var ViewType = ConfigurationManager.doc.GetElement(viewFamilyTypeId);
             var Level = ConfigurationManager.doc.GetElement(levelId);
 
      
-            fEle.Name = Utilities.GetUniqueViewName(ConfigurationManager.doc, (ViewType.Name + " " + Level.Name));
+            viewPlan.Name = Utilities.GetUniqueViewName(ConfigurationManager.doc, (ViewType.Name + " " + Level.Name));
 
-            fEle.get_Parameter(BuiltInParameter.VIEW_PHASE).Set(phaseId);
-            fEle.get_Parameter(BuiltInParameter.VIEW_PHASE_FILTER).Set(phaseFilterId);
+            viewPlan.get_Parameter(BuiltInParameter.VIEW_PHASE).Set(phaseId);
+            viewPlan.get_Parameter(BuiltInParameter.VIEW_PHASE_FILTER).Set(phaseFilterId);
 
             var ids = new List<ElementId>();
             ids.Add(ConfigurationManager.doc.Settings.Categories.get_Item(BuiltInCategory.OST_Sections).Id);
@@ -1325,9 +1325,9 @@ namespace Fi2NG.Model
 
             foreach (ElementId id in ids)
             {
-                if (fEle.CanCategoryBeHidden(id))
+                if (viewPlan.CanCategoryBeHidden(id))
                 {
-                    fEle.SetCategoryHidden(id, true);
+                    viewPlan.SetCategoryHidden(id, true);
                 }
 
             }
