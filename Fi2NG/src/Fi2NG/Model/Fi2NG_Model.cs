@@ -512,13 +512,13 @@ namespace Fi2NG.Model
 
             foreach (var option in close_options)
             {
-                var newType = new ComboItem();
-                newType.Id = ElementId.InvalidElementId;
-                newType.Text = option;
-                newType.Name = option;
-                newType.Selected = true;
+                var newOption = new ComboItem();
+                newOption.Id = ElementId.InvalidElementId;
+                newOption.Text = option;
+                newOption.Name = option;
+                newOption.Selected = true;
 
-                combos.Add(newType);
+                combos.Add(newOption);
             }
         }
         /// <summary>
@@ -744,12 +744,12 @@ namespace Fi2NG.Model
                 if (transaction.Start("Fi2NG - Update Area Information") == TransactionStatus.Started)
                 {
                     #region UPDATE ROOM
-                    foreach (var p in all_fi2rooms)
+                    foreach (var fi2Room in all_fi2rooms)
                     {
 
-                        if (p.GUID != null && p.GUID != string.Empty)
+                        if (fi2Room.GUID != null && fi2Room.GUID != string.Empty)
                         {
-                            var room = ConfigurationManager.doc.GetElement(p.Id);
+                            var room = ConfigurationManager.doc.GetElement(fi2Room.Id);
 
                             // The RoomBTA, RoomBRA and RoomNTA tags must be configured, otherwise
                             // FirstOrDefault returns null and this throws inside the open
@@ -759,9 +759,9 @@ namespace Fi2NG.Model
                             var param_nta = room.LookupParameter(ConfigurationManager.standardParameters.FirstOrDefault(x => x.Tag == "RoomNTA").ParameterName);
                             if (param_bta != null)
                             {
-                                if (p.bta_region != null)
+                                if (fi2Room.bta_region != null)
                                 {
-                                    param_bta.Set(p.bta_region.Area);
+                                    param_bta.Set(fi2Room.bta_region.Area);
                                 }
                                 else
                                 {
@@ -770,9 +770,9 @@ namespace Fi2NG.Model
                             }
                             if (param_bra != null)
                             {
-                                if (p.bra_region != null)
+                                if (fi2Room.bra_region != null)
                                 {
-                                    param_bra.Set(p.bra_region.Area);
+                                    param_bra.Set(fi2Room.bra_region.Area);
                                 }
                                 else
                                 {
@@ -781,9 +781,9 @@ namespace Fi2NG.Model
                             }
                             if (param_nta != null)
                             {
-                                if (p.nta_region != null)
+                                if (fi2Room.nta_region != null)
                                 {
-                                    param_nta.Set(p.nta_region.Area);
+                                    param_nta.Set(fi2Room.nta_region.Area);
                                 }
                                 else
                                 {
@@ -1212,9 +1212,7 @@ namespace Fi2NG.Model
 
             var items = col.OfClass(typeof(TextNoteType)).ToElements();
 
-            var x = items.FirstOrDefault() as TextNoteType;
-
-            return x;
+            return items.FirstOrDefault() as TextNoteType;
         }
 
         //VIEWS
