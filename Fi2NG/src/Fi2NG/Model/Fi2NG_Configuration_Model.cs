@@ -111,7 +111,7 @@ namespace Fi2NG.Model
             purposes.Add("Level ATemp");
 
             IList<string> Tags = new List<String>() { "RoomGUID", "RoomZone", "RoomZoneArea", "RoomATemp", "RoomNTA", "RoomBRA", "RoomBTA", "PreviewAreaClass", "BuildingGUID", "BuildingDesignation", "BuildingName", "PropertyGUID", "PropertyDesignation", "PropertyName", "LevelGUID", "LevelDesignation", "LevelName", "LevelATemp" };
-            // The lists below are parallel to purposes and are read by the same index y, so an
+            // The lists below are parallel to purposes and are read by the same index, so an
             // entry added, removed or moved in one list must be changed at the same position in
             // all of them. ParameterType is display text only; filtering uses ParameterTypeF and
             // categories.
@@ -124,18 +124,18 @@ namespace Fi2NG.Model
             // every one of these 18 tags or construction throws a NullReferenceException.
             IList<string> defaults = new List<String>() { ConfigurationManager.standardParameters.FirstOrDefault(x => x.Tag == "RoomGUID").ParameterName, ConfigurationManager.standardParameters.FirstOrDefault(x => x.Tag == "RoomZone").ParameterName, ConfigurationManager.standardParameters.FirstOrDefault(x => x.Tag == "RoomZoneArea").ParameterName, ConfigurationManager.standardParameters.FirstOrDefault(x => x.Tag == "RoomATemp").ParameterName, ConfigurationManager.standardParameters.FirstOrDefault(x => x.Tag == "RoomNTA").ParameterName, ConfigurationManager.standardParameters.FirstOrDefault(x => x.Tag == "RoomBRA").ParameterName, ConfigurationManager.standardParameters.FirstOrDefault(x => x.Tag == "RoomBTA").ParameterName, ConfigurationManager.standardParameters.FirstOrDefault(x => x.Tag == "PreviewAreaClass").ParameterName, ConfigurationManager.standardParameters.FirstOrDefault(x => x.Tag == "BuildingGUID").ParameterName, ConfigurationManager.standardParameters.FirstOrDefault(x => x.Tag == "BuildingDesignation").ParameterName, ConfigurationManager.standardParameters.FirstOrDefault(x => x.Tag == "BuildingName").ParameterName, ConfigurationManager.standardParameters.FirstOrDefault(x => x.Tag == "PropertyGUID").ParameterName, ConfigurationManager.standardParameters.FirstOrDefault(x => x.Tag == "PropertyDesignation").ParameterName, ConfigurationManager.standardParameters.FirstOrDefault(x => x.Tag == "PropertyName").ParameterName, ConfigurationManager.standardParameters.FirstOrDefault(x => x.Tag == "LevelGUID").ParameterName, ConfigurationManager.standardParameters.FirstOrDefault(x => x.Tag == "LevelDesignation").ParameterName, ConfigurationManager.standardParameters.FirstOrDefault(x => x.Tag == "LevelName").ParameterName, ConfigurationManager.standardParameters.FirstOrDefault(x => x.Tag == "LevelATemp").ParameterName };
 
-            int y = 0;
+            int index = 0;
             foreach (string purpose in purposes)
             {
                 ConfigurationParameter configurationParameter = new ConfigurationParameter();
                 configurationParameter.Active = true;
                 configurationParameter.Purpose = purpose;
-                configurationParameter.ParameterType = ParameterType[y];
-                configurationParameter.ParameterName = defaults[y];
-                configurationParameter.Tag = Tags[y];
+                configurationParameter.ParameterType = ParameterType[index];
+                configurationParameter.ParameterName = defaults[index];
+                configurationParameter.Tag = Tags[index];
                 configurationParameter.Status = PackIconKind.Error;
-                configurationParameter.datatype = ParameterTypeF[y];
-                configurationParameter.categories = categories[y];
+                configurationParameter.datatype = ParameterTypeF[index];
+                configurationParameter.categories = categories[index];
                 // An empty stored name is shown as the "<Not Selected>" placeholder so it matches
                 // the first combo item that get_items always adds.
                 if (configurationParameter.ParameterName == "") { configurationParameter.ParameterName = "<Not Selected>"; }
@@ -145,7 +145,7 @@ namespace Fi2NG.Model
                 configurationParameter.ParameterNames = get_items(configurationParameter);
 
                 ConfigurationParameters.Add(configurationParameter);
-                y++;
+                index++;
             }
 
             RaisePropertyChanged("ConfigurationParameters");
