@@ -206,10 +206,10 @@ namespace Fi2NG.Model
                {
                    if (parameter.GetDataType().Equals(ConfigurationParameter.datatype))
                    {
-                       ComboItem itemp = new ComboItem();
-                       itemp.ParameterName = parameter.Name;
-                       itemp.Text = parameter.Name;
-                       items.Add(itemp);
+                       ComboItem parameterItem = new ComboItem();
+                       parameterItem.ParameterName = parameter.Name;
+                       parameterItem.Text = parameter.Name;
+                       items.Add(parameterItem);
                    }
                }
            }
@@ -219,19 +219,19 @@ namespace Fi2NG.Model
                // shared binding and so never comes from room_parameters.
                if (ConfigurationParameter.datatype.Equals(SpecTypeId.String.Text))
                {
-                   ComboItem itempd = new ComboItem();
-                   itempd.ParameterName = "Department";
-                   itempd.Text = "Department";
-                   items.Add(itempd);
+                   ComboItem departmentItem = new ComboItem();
+                   departmentItem.ParameterName = "Department";
+                   departmentItem.Text = "Department";
+                   items.Add(departmentItem);
                }
                foreach (Definition parameter in room_parameters)
                {
                    if (parameter.GetDataType().Equals(ConfigurationParameter.datatype))
                    {
-                       ComboItem itemp = new ComboItem();
-                       itemp.ParameterName = parameter.Name;
-                       itemp.Text = parameter.Name;
-                       items.Add(itemp);
+                       ComboItem parameterItem = new ComboItem();
+                       parameterItem.ParameterName = parameter.Name;
+                       parameterItem.Text = parameter.Name;
+                       items.Add(parameterItem);
                    }
                }
            }
@@ -241,10 +241,10 @@ namespace Fi2NG.Model
                {
                    if (parameter.GetDataType().Equals(ConfigurationParameter.datatype))
                    {
-                       ComboItem itemp = new ComboItem();
-                       itemp.ParameterName = parameter.Name;
-                       itemp.Text = parameter.Name;
-                       items.Add(itemp);
+                       ComboItem parameterItem = new ComboItem();
+                       parameterItem.ParameterName = parameter.Name;
+                       parameterItem.Text = parameter.Name;
+                       items.Add(parameterItem);
                    }
                }
            }
@@ -254,10 +254,10 @@ namespace Fi2NG.Model
                {
                    if (parameter.GetDataType().Equals(ConfigurationParameter.datatype))
                    {
-                       ComboItem itempc = new ComboItem();
-                       itempc.ParameterName = parameter.Name;
-                       itempc.Text = parameter.Name;
-                       items.Add(itempc);
+                       ComboItem parameterItem = new ComboItem();
+                       parameterItem.ParameterName = parameter.Name;
+                       parameterItem.Text = parameter.Name;
+                       items.Add(parameterItem);
                    }
                }
            }
