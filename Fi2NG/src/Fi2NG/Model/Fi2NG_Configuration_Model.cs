@@ -697,26 +697,26 @@ namespace Fi2NG.Model
         /// Both lists must contain all 18 tags, since a missing one makes FirstOrDefault return
         /// null and throw.
         /// </summary>
-        private void MatchConfigurationManager(IList<IParameter> ConfigurationParameters)
+        private void MatchConfigurationManager(IList<IParameter> parameters)
         {
-            ConfigurationManager.standardParameters.FirstOrDefault(x => x.Tag == "RoomGUID").ParameterName = ConfigurationParameters.FirstOrDefault(x => x.Tag == "RoomGUID").ParameterName;
-            ConfigurationManager.standardParameters.FirstOrDefault(x => x.Tag == "RoomZone").ParameterName = ConfigurationParameters.FirstOrDefault(x => x.Tag == "RoomZone").ParameterName;
-            ConfigurationManager.standardParameters.FirstOrDefault(x => x.Tag == "RoomZoneArea").ParameterName = ConfigurationParameters.FirstOrDefault(x => x.Tag == "RoomZoneArea").ParameterName;
-            ConfigurationManager.standardParameters.FirstOrDefault(x => x.Tag == "RoomATemp").ParameterName = ConfigurationParameters.FirstOrDefault(x => x.Tag == "RoomATemp").ParameterName;
-            ConfigurationManager.standardParameters.FirstOrDefault(x => x.Tag == "RoomNTA").ParameterName = ConfigurationParameters.FirstOrDefault(x => x.Tag == "RoomNTA").ParameterName;
-            ConfigurationManager.standardParameters.FirstOrDefault(x => x.Tag == "RoomBRA").ParameterName = ConfigurationParameters.FirstOrDefault(x => x.Tag == "RoomBRA").ParameterName;
-            ConfigurationManager.standardParameters.FirstOrDefault(x => x.Tag == "RoomBTA").ParameterName = ConfigurationParameters.FirstOrDefault(x => x.Tag == "RoomBTA").ParameterName;
-            ConfigurationManager.standardParameters.FirstOrDefault(x => x.Tag == "PreviewAreaClass").ParameterName = ConfigurationParameters.FirstOrDefault(x => x.Tag == "PreviewAreaClass").ParameterName;
-            ConfigurationManager.standardParameters.FirstOrDefault(x => x.Tag == "BuildingGUID").ParameterName = ConfigurationParameters.FirstOrDefault(x => x.Tag == "BuildingGUID").ParameterName;
-            ConfigurationManager.standardParameters.FirstOrDefault(x => x.Tag == "BuildingDesignation").ParameterName = ConfigurationParameters.FirstOrDefault(x => x.Tag == "BuildingDesignation").ParameterName;
-            ConfigurationManager.standardParameters.FirstOrDefault(x => x.Tag == "BuildingName").ParameterName = ConfigurationParameters.FirstOrDefault(x => x.Tag == "BuildingName").ParameterName;
-            ConfigurationManager.standardParameters.FirstOrDefault(x => x.Tag == "PropertyGUID").ParameterName = ConfigurationParameters.FirstOrDefault(x => x.Tag == "PropertyGUID").ParameterName;
-            ConfigurationManager.standardParameters.FirstOrDefault(x => x.Tag == "PropertyDesignation").ParameterName = ConfigurationParameters.FirstOrDefault(x => x.Tag == "PropertyDesignation").ParameterName;
-            ConfigurationManager.standardParameters.FirstOrDefault(x => x.Tag == "PropertyName").ParameterName = ConfigurationParameters.FirstOrDefault(x => x.Tag == "PropertyName").ParameterName;
-            ConfigurationManager.standardParameters.FirstOrDefault(x => x.Tag == "LevelATemp").ParameterName = ConfigurationParameters.FirstOrDefault(x => x.Tag == "LevelATemp").ParameterName;
-            ConfigurationManager.standardParameters.FirstOrDefault(x => x.Tag == "LevelGUID").ParameterName = ConfigurationParameters.FirstOrDefault(x => x.Tag == "LevelGUID").ParameterName;
-            ConfigurationManager.standardParameters.FirstOrDefault(x => x.Tag == "LevelDesignation").ParameterName = ConfigurationParameters.FirstOrDefault(x => x.Tag == "LevelDesignation").ParameterName;
-            ConfigurationManager.standardParameters.FirstOrDefault(x => x.Tag == "LevelName").ParameterName = ConfigurationParameters.FirstOrDefault(x => x.Tag == "LevelName").ParameterName;
+            ConfigurationManager.standardParameters.FirstOrDefault(x => x.Tag == "RoomGUID").ParameterName = parameters.FirstOrDefault(x => x.Tag == "RoomGUID").ParameterName;
+            ConfigurationManager.standardParameters.FirstOrDefault(x => x.Tag == "RoomZone").ParameterName = parameters.FirstOrDefault(x => x.Tag == "RoomZone").ParameterName;
+            ConfigurationManager.standardParameters.FirstOrDefault(x => x.Tag == "RoomZoneArea").ParameterName = parameters.FirstOrDefault(x => x.Tag == "RoomZoneArea").ParameterName;
+            ConfigurationManager.standardParameters.FirstOrDefault(x => x.Tag == "RoomATemp").ParameterName = parameters.FirstOrDefault(x => x.Tag == "RoomATemp").ParameterName;
+            ConfigurationManager.standardParameters.FirstOrDefault(x => x.Tag == "RoomNTA").ParameterName = parameters.FirstOrDefault(x => x.Tag == "RoomNTA").ParameterName;
+            ConfigurationManager.standardParameters.FirstOrDefault(x => x.Tag == "RoomBRA").ParameterName = parameters.FirstOrDefault(x => x.Tag == "RoomBRA").ParameterName;
+            ConfigurationManager.standardParameters.FirstOrDefault(x => x.Tag == "RoomBTA").ParameterName = parameters.FirstOrDefault(x => x.Tag == "RoomBTA").ParameterName;
+            ConfigurationManager.standardParameters.FirstOrDefault(x => x.Tag == "PreviewAreaClass").ParameterName = parameters.FirstOrDefault(x => x.Tag == "PreviewAreaClass").ParameterName;
+            ConfigurationManager.standardParameters.FirstOrDefault(x => x.Tag == "BuildingGUID").ParameterName = parameters.FirstOrDefault(x => x.Tag == "BuildingGUID").ParameterName;
+            ConfigurationManager.standardParameters.FirstOrDefault(x => x.Tag == "BuildingDesignation").ParameterName = parameters.FirstOrDefault(x => x.Tag == "BuildingDesignation").ParameterName;
+            ConfigurationManager.standardParameters.FirstOrDefault(x => x.Tag == "BuildingName").ParameterName = parameters.FirstOrDefault(x => x.Tag == "BuildingName").ParameterName;
+            ConfigurationManager.standardParameters.FirstOrDefault(x => x.Tag == "PropertyGUID").ParameterName = parameters.FirstOrDefault(x => x.Tag == "PropertyGUID").ParameterName;
+            ConfigurationManager.standardParameters.FirstOrDefault(x => x.Tag == "PropertyDesignation").ParameterName = parameters.FirstOrDefault(x => x.Tag == "PropertyDesignation").ParameterName;
+            ConfigurationManager.standardParameters.FirstOrDefault(x => x.Tag == "PropertyName").ParameterName = parameters.FirstOrDefault(x => x.Tag == "PropertyName").ParameterName;
+            ConfigurationManager.standardParameters.FirstOrDefault(x => x.Tag == "LevelATemp").ParameterName = parameters.FirstOrDefault(x => x.Tag == "LevelATemp").ParameterName;
+            ConfigurationManager.standardParameters.FirstOrDefault(x => x.Tag == "LevelGUID").ParameterName = parameters.FirstOrDefault(x => x.Tag == "LevelGUID").ParameterName;
+            ConfigurationManager.standardParameters.FirstOrDefault(x => x.Tag == "LevelDesignation").ParameterName = parameters.FirstOrDefault(x => x.Tag == "LevelDesignation").ParameterName;
+            ConfigurationManager.standardParameters.FirstOrDefault(x => x.Tag == "LevelName").ParameterName = parameters.FirstOrDefault(x => x.Tag == "LevelName").ParameterName;
         }
     }
 }
