@@ -97,9 +97,9 @@ namespace BeltaRen.CQFi2Xml
         public CQFi2Structure Createstructure(CQFi2Property property) {
             // Adds the new structure through the structures getter, which returns the live list
             // rather than a copy.
-            var wall = new CQFi2Structure ();
-            property.structures.Add(wall);
-            return wall;
+            var structure = new CQFi2Structure ();
+            property.structures.Add(structure);
+            return structure;
         }
 
         /// <summary>

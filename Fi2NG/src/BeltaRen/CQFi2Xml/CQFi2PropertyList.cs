@@ -329,15 +329,15 @@ namespace BeltaRen.CQFi2Xml
 
                 foreach (CQFi2Structure structure in item.structures)
                 {
-                    string Owner2 = string.Empty;
+                    string propertyOwner = string.Empty;
                     if (!string.IsNullOrEmpty(item.Owner))
                     {
-                        Owner2 = item.Owner;
+                        propertyOwner = item.Owner;
                     }
-                    string Owner3 = string.Empty;
+                    string structureOwner = string.Empty;
                     if (!string.IsNullOrEmpty(structure.Owner))
                     {
-                        Owner3 = structure.Owner;
+                        structureOwner = structure.Owner;
                     }
 
                     currentElement = xmlDoc.Descendants("fi2datalist").Last();
@@ -346,10 +346,10 @@ namespace BeltaRen.CQFi2Xml
                         new XElement("fi2structure",
                         new XAttribute("id", structure.Fi2Itemid),
                         new XElement("fi2struct_ids",
-                        new XElement("fi2_id", new XAttribute("usage", structure.Description), new XAttribute("owner", Owner3), structure.Fi2struct_sysids),
-                        new XElement("fi2_id", new XAttribute("usage", "GUID"), new XAttribute("owner", Owner3), structure.Fi2struct_ids)),
+                        new XElement("fi2_id", new XAttribute("usage", structure.Description), new XAttribute("owner", structureOwner), structure.Fi2struct_sysids),
+                        new XElement("fi2_id", new XAttribute("usage", "GUID"), new XAttribute("owner", structureOwner), structure.Fi2struct_ids)),
                         new XElement("fi2struct_sysids", new XElement("fi2_sysid",
-                        structure.Fi2struct_sysids, new XAttribute("usage", "Systemid"), new XAttribute("owner", Owner2)))))
+                        structure.Fi2struct_sysids, new XAttribute("usage", "Systemid"), new XAttribute("owner", propertyOwner)))))
 
                         );
 
@@ -566,7 +566,7 @@ namespace BeltaRen.CQFi2Xml
                 // falls into the 1.22 namespace. This pass must run after the using blocks above
                 // have closed the file.
                 StreamReader sr = new StreamReader(filepath);
-                string prefix1 = string.Empty;
+                string rootLine = string.Empty;
 
                 string line = string.Empty;
                 while ((line = sr.ReadLine()) != null)
@@ -579,16 +579,16 @@ namespace BeltaRen.CQFi2Xml
                 // Only the declaring line is rewritten, for example `xmlns:x="…"` becomes
                 // `xmlns="…"`. Elements never carried the x prefix, so nothing else needs
                 // renaming.
-                prefix1 = System.Text.RegularExpressions.Regex.Replace(line, "xmlns:x", "xmlns");
+                rootLine = System.Text.RegularExpressions.Regex.Replace(line, "xmlns:x", "xmlns");
                 sr.Close();
 
-                StreamReader s = new StreamReader(filepath);
-                string contents = s.ReadToEnd();
+                StreamReader reader = new StreamReader(filepath);
+                string contents = reader.ReadToEnd();
                 // The matched root line is passed as a regex pattern, so each '.' in it matches
                 // any character. If no line contained "xmlns:x", line is null here and
                 // Regex.Replace throws.
-                contents = System.Text.RegularExpressions.Regex.Replace(contents, line, prefix1);
-                s.Close();
+                contents = System.Text.RegularExpressions.Regex.Replace(contents, line, rootLine);
+                reader.Close();
                 StreamWriter sWriter = new StreamWriter(filepath);
                 sWriter.Write(contents);
                 sWriter.Close();
@@ -628,7 +628,7 @@ namespace BeltaRen.CQFi2Xml
 
                 // The returned view is the root that property, structure, floor and space view
                 // items are nested under.
-                var v1 = message.Messagedata.ViewList.Add(6); //6 property, 5 structure
+                var propertyView = message.Messagedata.ViewList.Add(6); //6 property, 5 structure
                 var property = new Galberix.Fi2express.Propertymessage.ViewItem();
                 var structure = new Galberix.Fi2express.Propertymessage.ViewItem();
                 var floor = new Galberix.Fi2express.Propertymessage.ViewItem();
@@ -646,7 +646,7 @@ namespace BeltaRen.CQFi2Xml
 
                     // Each data item is added to the data list and also to the view tree. The view
                     // items only reference ids held in the data list.
-                    property = v1.ViewItems.Add(propr);
+                    property = propertyView.ViewItems.Add(propr);
 
                     foreach (CQFi2Structure structureitem in item.structures)
                     {
@@ -775,23 +775,23 @@ namespace BeltaRen.CQFi2Xml
                 document.Id ="ID000001";
                 document.Origin = "Telsatra AB";
 
-                string intXml1 = "<fib:FI2DOKUMENT xmlns:fib=\"http://www.fi2002.se/fi2base\" xmlns=\"http://www.fi2992.se/bygginfo_001\" xmlns:fif=\"http://www.fi2002.se/fi2fields\" xmlns:ifc=\"http://www.iai-international.org/ifcXML/ifc2x_platform\"><fib:FI2DokumentID>" + fi2xml_id_text + "</fib:FI2DokumentID><fib:FI2DokumentBeteckning>-</fib:FI2DokumentBeteckning><fib:FI2DokumentAndringsbeteckning>-</fib:FI2DokumentAndringsbeteckning><fib:FI2DokumentTitel>FI2NG by Telsatra Labs (Revit)</fib:FI2DokumentTitel></fib:FI2DOKUMENT>";
-                document.Data = intXml1;
+                string documentXml = "<fib:FI2DOKUMENT xmlns:fib=\"http://www.fi2002.se/fi2base\" xmlns=\"http://www.fi2992.se/bygginfo_001\" xmlns:fif=\"http://www.fi2002.se/fi2fields\" xmlns:ifc=\"http://www.iai-international.org/ifcXML/ifc2x_platform\"><fib:FI2DokumentID>" + fi2xml_id_text + "</fib:FI2DokumentID><fib:FI2DokumentBeteckning>-</fib:FI2DokumentBeteckning><fib:FI2DokumentAndringsbeteckning>-</fib:FI2DokumentAndringsbeteckning><fib:FI2DokumentTitel>FI2NG by Telsatra Labs (Revit)</fib:FI2DokumentTitel></fib:FI2DOKUMENT>";
+                document.Data = documentXml;
                 message.Messagedata.AppareaList.Add(document);
 
                 try
                 {
                     // The second argument makes the 1.3 schema namespace the default namespace for
                     // every serialized element.
-                    System.Xml.Serialization.XmlSerializer xsSubmit = new System.Xml.Serialization.XmlSerializer(typeof(Galberix.Fi2express.Propertymessage.Propertymessage), "http://www.fi2.se/schemas/1.3");
+                    System.Xml.Serialization.XmlSerializer serializer = new System.Xml.Serialization.XmlSerializer(typeof(Galberix.Fi2express.Propertymessage.Propertymessage), "http://www.fi2.se/schemas/1.3");
                     MemoryStream ms = new MemoryStream();
-                    xsSubmit.Serialize(ms, message);
+                    serializer.Serialize(ms, message);
                     ms.Position = 0;
                     // The text is serialized to memory first, so a serialization failure leaves
                     // any existing file at filepath untouched. The file is opened with
                     // FileMode.Create only after this succeeds.
                     StreamReader sr = new StreamReader(ms);
-                    string myStr = sr.ReadToEnd();
+                    string xmlText = sr.ReadToEnd();
                     sr.Close();
                     ms.Close();
 
@@ -799,7 +799,7 @@ namespace BeltaRen.CQFi2Xml
                     {
                         using (TextWriter tw = new StreamWriter(fs))
                         {
-                            tw.Write(myStr);
+                            tw.Write(xmlText);
                         }
                     }
                 }
@@ -979,12 +979,12 @@ namespace BeltaRen.CQFi2Xml
                             fi2Floor.Fi2NGIdList = fi2PlanIdList;
 
                             Fi2NG.Fi2NGClasses.Fi2NGSysIdList fi2PlanSysIdList = new Fi2NG.Fi2NGClasses.Fi2NGSysIdList();
-                            Fi2NG.Fi2NGClasses.Fi2NGId fi2PlanGUID2 = new Fi2NG.Fi2NGClasses.Fi2NGId();
-                            fi2PlanGUID2.Id = flooritem.Fi2spsys_ids;
-                            fi2PlanGUID2.Usage = "Systemid";
-                            fi2PlanGUID2.Owner = "Telsatra";
-                            fi2PlanGUID2.Origin = "";
-                            fi2PlanSysIdList.Fi2NGSysIds.Add(fi2PlanGUID2);
+                            Fi2NG.Fi2NGClasses.Fi2NGId fi2PlanSysId = new Fi2NG.Fi2NGClasses.Fi2NGId();
+                            fi2PlanSysId.Id = flooritem.Fi2spsys_ids;
+                            fi2PlanSysId.Usage = "Systemid";
+                            fi2PlanSysId.Owner = "Telsatra";
+                            fi2PlanSysId.Origin = "";
+                            fi2PlanSysIdList.Fi2NGSysIds.Add(fi2PlanSysId);
                             fi2Floor.Fi2NG_SysIdList = fi2PlanSysIdList;
 
                             fi2Floor.Fi2NGAreaValue = new Fi2NG.Fi2NGClasses.Fi2NGAreaValue();
@@ -1146,12 +1146,12 @@ namespace BeltaRen.CQFi2Xml
                 try
                 {
                     message.Fi2NGMessageData.Fi2NGAppAreaList.Fi2NGAppAreaItem = document;
-                    System.Xml.Serialization.XmlSerializer xsSubmit = new System.Xml.Serialization.XmlSerializer(typeof(Fi2NG.Fi2NGClasses.Fi2NGPropertyMessage), "http://www.fi2.se/schemas/1.3");
+                    System.Xml.Serialization.XmlSerializer serializer = new System.Xml.Serialization.XmlSerializer(typeof(Fi2NG.Fi2NGClasses.Fi2NGPropertyMessage), "http://www.fi2.se/schemas/1.3");
                     MemoryStream ms = new MemoryStream();
-                    xsSubmit.Serialize(ms, message);
+                    serializer.Serialize(ms, message);
                     ms.Position = 0;
                     StreamReader sr = new StreamReader(ms);
-                    string myStr = sr.ReadToEnd();
+                    string xmlText = sr.ReadToEnd();
                     sr.Close();
                     ms.Close();
 
@@ -1159,7 +1159,7 @@ namespace BeltaRen.CQFi2Xml
                     {
                         using (TextWriter tw = new StreamWriter(fs))
                         {
-                            tw.Write(myStr);
+                            tw.Write(xmlText);
                         }
                     }
                 }
@@ -1251,15 +1251,15 @@ namespace BeltaRen.CQFi2Xml
 
                     foreach (CQFi2Structure structure in property.structures)
                     {
-                        string Owner2 = string.Empty;
+                        string propertyOwner = string.Empty;
                         if (!string.IsNullOrEmpty(property.Owner))
                         {
-                            Owner2 = property.Owner;
+                            propertyOwner = property.Owner;
                         }
-                        string Owner3 = string.Empty;
+                        string structureOwner = string.Empty;
                         if (!string.IsNullOrEmpty(structure.Owner))
                         {
-                            Owner3 = structure.Owner;
+                            structureOwner = structure.Owner;
                         }
 
                         currentElement = xmlDoc.Descendants("fi2structurelist").Last();
@@ -1267,10 +1267,10 @@ namespace BeltaRen.CQFi2Xml
                             new XElement("fi2structure",
                             new XAttribute("id", structure.Fi2Itemid),
                             new XElement("fi2struct_ids",
-                            new XElement("fi2_id", new XAttribute("usage", structure.Description), new XAttribute("owner", Owner3), structure.Fi2struct_sysids),
-                            new XElement("fi2_id", new XAttribute("usage", "GUID"), new XAttribute("owner", Owner3), structure.Fi2struct_ids)),
+                            new XElement("fi2_id", new XAttribute("usage", structure.Description), new XAttribute("owner", structureOwner), structure.Fi2struct_sysids),
+                            new XElement("fi2_id", new XAttribute("usage", "GUID"), new XAttribute("owner", structureOwner), structure.Fi2struct_ids)),
                             new XElement("fi2struct_sysids", new XElement("fi2_sysid",
-                            structure.Fi2struct_sysids, new XAttribute("usage", "Systemid"), new XAttribute("owner", Owner2)))));
+                            structure.Fi2struct_sysids, new XAttribute("usage", "Systemid"), new XAttribute("owner", propertyOwner)))));
                         
                         // Structure.Floors shares the current structure's list, so the floor loop
                         // covers exactly this structure.
@@ -1414,16 +1414,16 @@ namespace BeltaRen.CQFi2Xml
             
             // The SysID column names the target tag. Only rows marked fi2element_ids or
             // fi2element_class produce output, and in that order: all ids first, then all classes.
-            var x = dt.AsEnumerable().Where(r => r.Field<string>("SysID") == "fi2element_ids");
-            var y = dt.AsEnumerable().Where(r => r.Field<string>("SysID") == "fi2element_class");
+            var idRows = dt.AsEnumerable().Where(r => r.Field<string>("SysID") == "fi2element_ids");
+            var classRows = dt.AsEnumerable().Where(r => r.Field<string>("SysID") == "fi2element_class");
 
-            foreach (var row in x)
+            foreach (var row in idRows)
             {
                 currentElement.Add(
                 new XElement("fi2element_ids",
                 new XElement("fi2_id", row.Field<string>("RevitParameterValue"))));
             }
-            foreach (var row in y)
+            foreach (var row in classRows)
             {
                 currentElement.Add(
                 new XElement("fi2element_class",
