@@ -486,13 +486,13 @@ namespace BeltaRen.CQFi2Xml
                             currentElement = xmlDoc.Descendants(xmlns3 + "innerCurves").Last();
                             currentElement.Add(new XElement(xmlns3 + "Polyline", new XElement(xmlns3 + "points")));
 
-                            foreach (CQFi2Points curve in item)
+                            foreach (CQFi2Points point in item)
                             {
                                 // The target is the points element of the Polyline just added, so
                                 // each inner curve keeps its own points.
                                 currentElement = xmlDoc.Descendants(xmlns3 + "points").Last();
                                 currentElement.Add(new XElement(xmlns3 + "CartesianPoint",
-                                    new XElement(xmlns3 + "coordinates", Math.Round(curve.X, 2).ToString(System.Globalization.CultureInfo.InvariantCulture) + " " + Math.Round(curve.Y, 2).ToString(System.Globalization.CultureInfo.InvariantCulture) + " " + Math.Round(curve.Z, 2).ToString(System.Globalization.CultureInfo.InvariantCulture))));
+                                    new XElement(xmlns3 + "coordinates", Math.Round(point.X, 2).ToString(System.Globalization.CultureInfo.InvariantCulture) + " " + Math.Round(point.Y, 2).ToString(System.Globalization.CultureInfo.InvariantCulture) + " " + Math.Round(point.Z, 2).ToString(System.Globalization.CultureInfo.InvariantCulture))));
                             }
                         }
 
@@ -505,13 +505,13 @@ namespace BeltaRen.CQFi2Xml
 
 
 
-                        foreach (CQFi2Points curve in ElementComponent.OuterCurve)
+                        foreach (CQFi2Points point in ElementComponent.OuterCurve)
                         {
                             // The target is the points element inside outerCurve, which was added
                             // after any innerCurves polylines, so it is the last one.
                             currentElement = xmlDoc.Descendants(xmlns3 + "points").Last();
                             currentElement.Add(new XElement(xmlns3 + "CartesianPoint",
-                                new XElement(xmlns3 + "coordinates", Math.Round(curve.X, 2).ToString(System.Globalization.CultureInfo.InvariantCulture) + " " + Math.Round(curve.Y, 2).ToString(System.Globalization.CultureInfo.InvariantCulture) + " " + Math.Round(curve.Z, 2).ToString(System.Globalization.CultureInfo.InvariantCulture))));
+                                new XElement(xmlns3 + "coordinates", Math.Round(point.X, 2).ToString(System.Globalization.CultureInfo.InvariantCulture) + " " + Math.Round(point.Y, 2).ToString(System.Globalization.CultureInfo.InvariantCulture) + " " + Math.Round(point.Z, 2).ToString(System.Globalization.CultureInfo.InvariantCulture))));
                         }
                     }
                     AppendDefaultElemetns();
@@ -717,13 +717,13 @@ namespace BeltaRen.CQFi2Xml
                                     // Only the first geometry definition of each area is exported.
                                     // An area with an empty GeomDefs list throws
                                     // ArgumentOutOfRangeException.
-                                    foreach (CQFi2Points curve in appArea.GeomDefs[0].OuterCurve)
+                                    foreach (CQFi2Points point in appArea.GeomDefs[0].OuterCurve)
                                     {
                                         polygon.Vertices.Add(new Galberix.Fi2express.Vertex
                                         {
-                                            X = Math.Round(curve.X, 4),
-                                            Y = Math.Round(curve.Y, 4),
-                                            Z = Math.Round(curve.Z, 4),
+                                            X = Math.Round(point.X, 4),
+                                            Y = Math.Round(point.Y, 4),
+                                            Z = Math.Round(point.Z, 4),
                                             Bulge=0.0
                                         });
                                     }
@@ -738,13 +738,13 @@ namespace BeltaRen.CQFi2Xml
                                         foreach (List<CQFi2Points> innerCurve in appArea.GeomDefs[0].InnerCurves)
                                         {
                                             Galberix.Fi2express.Interference inter = new Galberix.Fi2express.Interference();
-                                            foreach (CQFi2Points curve2 in innerCurve)
+                                            foreach (CQFi2Points point in innerCurve)
                                             {
                                                 inter.Vertices.Add(new Galberix.Fi2express.Vertex
                                                 {
-                                                    X = Math.Round(curve2.X, 4),
-                                                    Y = Math.Round(curve2.Y, 4),
-                                                    Z = Math.Round(curve2.Z, 4),
+                                                    X = Math.Round(point.X, 4),
+                                                    Y = Math.Round(point.Y, 4),
+                                                    Z = Math.Round(point.Z, 4),
                                                     Bulge = 0.0
                                                 });
                                             }
@@ -1069,12 +1069,12 @@ namespace BeltaRen.CQFi2Xml
                                     // Only GeomDefs[0] is used, and an empty list throws.
                                     // Coordinates are rounded to four places and written with
                                     // invariant culture, for example 1.23456 becomes "1.2346".
-                                    foreach (CQFi2Points curve in appArea.GeomDefs[0].OuterCurve)
+                                    foreach (CQFi2Points point in appArea.GeomDefs[0].OuterCurve)
                                     {
                                         Fi2NG.Fi2NGClasses.Fi2NGVertex vertex = new Fi2NG.Fi2NGClasses.Fi2NGVertex();
-                                        vertex.X = Math.Round(curve.X, 4).ToString(System.Globalization.CultureInfo.InvariantCulture);
-                                        vertex.Y = Math.Round(curve.Y, 4).ToString(System.Globalization.CultureInfo.InvariantCulture);
-                                        vertex.Z = Math.Round(curve.Z, 4).ToString(System.Globalization.CultureInfo.InvariantCulture);
+                                        vertex.X = Math.Round(point.X, 4).ToString(System.Globalization.CultureInfo.InvariantCulture);
+                                        vertex.Y = Math.Round(point.Y, 4).ToString(System.Globalization.CultureInfo.InvariantCulture);
+                                        vertex.Z = Math.Round(point.Z, 4).ToString(System.Globalization.CultureInfo.InvariantCulture);
                                         vertex.Bulge = "0";
                                         vertex.Unit = "";
                                         polygon.Fi2NGVertices.Add(vertex);
@@ -1088,12 +1088,12 @@ namespace BeltaRen.CQFi2Xml
                                         foreach (List<CQFi2Points> innerCurve in appArea.GeomDefs[0].InnerCurves)
                                         {
                                             Fi2NG.Fi2NGClasses.Fi2NGPolygon inter = new Fi2NG.Fi2NGClasses.Fi2NGPolygon();
-                                            foreach (CQFi2Points curve2 in innerCurve)
+                                            foreach (CQFi2Points point in innerCurve)
                                             {
                                                 Fi2NG.Fi2NGClasses.Fi2NGVertex vertex2 = new Fi2NG.Fi2NGClasses.Fi2NGVertex();
-                                                vertex2.X = Math.Round(curve2.X, 4).ToString(System.Globalization.CultureInfo.InvariantCulture);
-                                                vertex2.Y = Math.Round(curve2.Y, 4).ToString(System.Globalization.CultureInfo.InvariantCulture);
-                                                vertex2.Z = Math.Round(curve2.Z, 4).ToString(System.Globalization.CultureInfo.InvariantCulture);
+                                                vertex2.X = Math.Round(point.X, 4).ToString(System.Globalization.CultureInfo.InvariantCulture);
+                                                vertex2.Y = Math.Round(point.Y, 4).ToString(System.Globalization.CultureInfo.InvariantCulture);
+                                                vertex2.Z = Math.Round(point.Z, 4).ToString(System.Globalization.CultureInfo.InvariantCulture);
                                                 vertex2.Bulge = "0";
                                                 vertex2.Unit = "";
                                                 inter.Fi2NGVertices.Add(vertex2);
@@ -1506,14 +1506,14 @@ namespace BeltaRen.CQFi2Xml
                             currentElement.Add(new XElement(xmlns3 + "outerCurve",
                                 new XElement(xmlns3 + "Polyline", new XElement(xmlns3 + "points"))));
 
-                            foreach (CQFi2Points curve in ElementComponent.OuterCurve)
+                            foreach (CQFi2Points point in ElementComponent.OuterCurve)
                             {
                                 // double.ToString() follows the current culture, and a Swedish
                                 // culture writes a decimal comma. The comma is swapped for a dot.
                                 // For example, "12,35 4,5 0" becomes "12.35 4.5 0". The spaces
                                 // between coordinates are not affected, because the default format
                                 // adds no group separators.
-                                string XYZ = Math.Round(curve.X, 2).ToString() + " " + Math.Round(curve.Y, 2).ToString() + " " + Math.Round(curve.Z, 2).ToString();
+                                string XYZ = Math.Round(point.X, 2).ToString() + " " + Math.Round(point.Y, 2).ToString() + " " + Math.Round(point.Z, 2).ToString();
                                 if (XYZ.Contains(","))
                                 {
                                     StringBuilder replaced = new StringBuilder();
@@ -1538,11 +1538,11 @@ namespace BeltaRen.CQFi2Xml
                                 currentElement = xmlDoc.Descendants(xmlns3 + "innerCurves").Last();
                                 currentElement.Add(new XElement(xmlns3 + "Polyline", new XElement(xmlns3 + "points")));
 
-                                foreach (CQFi2Points curve in item)
+                                foreach (CQFi2Points point in item)
                                 {
                                    // This is the same culture-dependent formatting and
                                    // comma-to-dot swap as for the outer curve.
-                                   string XYZ = Math.Round(curve.X, 2).ToString() + " " + Math.Round(curve.Y, 2).ToString() + " " + Math.Round(curve.Z, 2).ToString();
+                                   string XYZ = Math.Round(point.X, 2).ToString() + " " + Math.Round(point.Y, 2).ToString() + " " + Math.Round(point.Z, 2).ToString();
                                     if (XYZ.Contains(","))
                                     {
                                         StringBuilder replaced = new StringBuilder();
