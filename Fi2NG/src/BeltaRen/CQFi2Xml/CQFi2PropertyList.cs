@@ -213,8 +213,6 @@ namespace BeltaRen.CQFi2Xml
 
             foreach (CQFi2Property item in creator.lstPropertylist.Property)
             {
-                CQFi2Property property = item;
-
                 // The whole document uses this pattern: look up the last element with a given
                 // name, then append to it. Output nesting therefore depends entirely on the order
                 // of the Add calls. Adding another element of the same name elsewhere in between
@@ -228,7 +226,7 @@ namespace BeltaRen.CQFi2Xml
                 CQFi2Appareaitem Area = creator.CreateArea();
                 CQFi2Elementcomponent ElementComponent = creator.CreateGeomDef();
 
-                foreach (CQFi2Structure structure in property.structures)
+                foreach (CQFi2Structure structure in item.structures)
                 {
                     // The fi2propertyitem added just above is the last one, so the structure nests
                     // under the current property.
@@ -1367,8 +1365,7 @@ namespace BeltaRen.CQFi2Xml
                 {
                     foreach (KeyValuePair<int, List<List<string>>> entry in doorProp)
                     {
-                        List<List<string>> val = entry.Value;
-                        createFi2Element(currentElement, val);
+                        createFi2Element(currentElement, entry.Value);
                     }
                 }
 
@@ -1393,7 +1390,7 @@ namespace BeltaRen.CQFi2Xml
 
         }
 
-        private void createFi2Element(XElement currentElement, List<List<string>> val)
+        private void createFi2Element(XElement currentElement, List<List<string>> rows)
         {
             DataTable dt = new DataTable();
             dt.Columns.Add("FI2Object", typeof(string));
@@ -1402,7 +1399,7 @@ namespace BeltaRen.CQFi2Xml
             dt.Columns.Add("SysID", typeof(string));
             dt.Columns.Add("RevitObject", typeof(string));
 
-            foreach (var item in val)
+            foreach (var item in rows)
             {
                 // Rows with fewer than five entries are dropped. Extra entries beyond the fifth
                 // are ignored.
