@@ -26,9 +26,9 @@ namespace Fi2NG.Model
             try
             {
                 var guidId = 1;
-                var strRoomInfo = new List<string>();
+                var skippedRooms = new List<string>();
                 var strMessage = "";
-                var number = 0;
+                var fileCount = 0;
 
                 // Each level produces its own XML file. The property, building and floor
                 // dictionaries and the creator are rebuilt per level, so these nodes are never
@@ -77,7 +77,7 @@ namespace Fi2NG.Model
 
                         // The hierarchy is built top-down: property, then building under it, then
                         // floor under that. A room missing any of the three GUIDs is listed in
-                        // strRoomInfo and skipped, so no partial branch is written for it.
+                        // skippedRooms and skipped, so no partial branch is written for it.
                         if (mRoom.XMLPlan.Fastighets_GUID != null)
                         {
                             var FastigheId = mRoom.XMLPlan.Fastighets_GUID;
@@ -106,7 +106,7 @@ namespace Fi2NG.Model
                         }
                         else
                         {
-                            strRoomInfo.Add("Room (ID): " + mRoom.Name + " (" + mRoom.Id + ")");
+                            skippedRooms.Add("Room (ID): " + mRoom.Name + " (" + mRoom.Id + ")");
                             continue;
                         }
 
@@ -138,7 +138,7 @@ namespace Fi2NG.Model
                         }
                         else
                         {
-                            strRoomInfo.Add("Room (ID): " + mRoom.Name + " (" + mRoom.Id + ")");
+                            skippedRooms.Add("Room (ID): " + mRoom.Name + " (" + mRoom.Id + ")");
                             continue;
                         }
 
@@ -176,7 +176,7 @@ namespace Fi2NG.Model
                         }
                         else
                         {
-                            strRoomInfo.Add("Room (ID): " + mRoom.Name + " (" + mRoom.Id + ")");
+                            skippedRooms.Add("Room (ID): " + mRoom.Name + " (" + mRoom.Id + ")");
                             continue;
                         }
 
@@ -233,14 +233,14 @@ namespace Fi2NG.Model
                         // Only BRA, BTA and NTA are exported, in the enum's declaration order.
                         // Because of that filter, the default branch of the switch is never
                         // reached.
-                        foreach (XmlAreaType sType in Enum.GetValues(typeof(XmlAreaType)))
+                        foreach (XmlAreaType areaType in Enum.GetValues(typeof(XmlAreaType)))
                         {
-                            if (sType.Equals(XmlAreaType.BRA) || sType.Equals(XmlAreaType.BTA) || sType.Equals(XmlAreaType.NTA))
+                            if (areaType.Equals(XmlAreaType.BRA) || areaType.Equals(XmlAreaType.BTA) || areaType.Equals(XmlAreaType.NTA))
                             {
                                 var pAreaitem = creator.CreateArea(pSpace);
 
                                 var valid2Create = true;
-                                switch (sType)
+                                switch (areaType)
                                 {
                                     case XmlAreaType.BTA:
                                         pAreaitem.AreaName = CQFi2Appareaitem.AreaNames.BTA;
@@ -261,7 +261,7 @@ namespace Fi2NG.Model
 
                                     pAreaitem.Owner = "Telsatra";
                                     // The room id is set first because the area item is passed to
-                                    // GetBoundary before line 349 replaces it. GetListPoints
+                                    // GetBoundary before it is replaced below. GetListPoints
                                     // copies this value into the geometry's Fi2Itemid.
                                     pAreaitem.Fi2Itemid = mRoom.Id.ToString();
 
@@ -270,9 +270,9 @@ namespace Fi2NG.Model
                                     // A boundary is requested only for a positive area of the
                                     // matching type. Otherwise geomdef stays an empty component,
                                     // and the area is still written with no points.
-                                    if ((mRoom.BRA > 0 && sType.Equals(XmlAreaType.BRA)) || (mRoom.BTA > 0 && sType.Equals(XmlAreaType.BTA)) || (mRoom.NTA > 0 && sType.Equals(XmlAreaType.NTA)))
+                                    if ((mRoom.BRA > 0 && areaType.Equals(XmlAreaType.BRA)) || (mRoom.BTA > 0 && areaType.Equals(XmlAreaType.BTA)) || (mRoom.NTA > 0 && areaType.Equals(XmlAreaType.NTA)))
                                     {
-                                        geomdef = GetBoundary(doc, mRoom, pAreaitem, sType, exportOrientation);
+                                        geomdef = GetBoundary(doc, mRoom, pAreaitem, areaType, exportOrientation);
 
                                     }
 
@@ -342,7 +342,7 @@ namespace Fi2NG.Model
                     if (File.Exists(strPath))
                     {
                         strMessage += Path.GetFileName(strPath) + "\n";
-                        number++;
+                        fileCount++;
                     }
                 }
 
@@ -380,10 +380,10 @@ namespace Fi2NG.Model
         private static List<XYZ> transform_points(List<XYZ> points,double radians)
         {
             var newList = new List<XYZ>();
-            var t = Transform.CreateRotationAtPoint(XYZ.BasisZ, -radians, XYZ.Zero);
+            var rotation = Transform.CreateRotationAtPoint(XYZ.BasisZ, -radians, XYZ.Zero);
             foreach (XYZ p in points)
             {
-                newList.Add(t.OfPoint(p));
+                newList.Add(rotation.OfPoint(p));
             }
             return newList;
         }
@@ -403,8 +403,7 @@ namespace Fi2NG.Model
 
                 foreach (XYZ t in tess)
                 {
-                    UV p = new UV(t.X, t.Y);
-                    xy_points.Add(p);
+                    xy_points.Add(new UV(t.X, t.Y));
                 }
             }
             int n = xy_points.Count;
@@ -472,8 +471,7 @@ namespace Fi2NG.Model
                         var lstPoints = new List<CQFi2Points>();
                         for (int i = 0; i < hole.Count; i++)
                         {
-                            var pts = new CQFi2Points(hole[i].X, hole[i].Y, hole[i].Z);
-                            lstPoints.Add(pts);
+                            lstPoints.Add(new CQFi2Points(hole[i].X, hole[i].Y, hole[i].Z));
                         }
                         holeList.Add(lstPoints);
                     }
@@ -483,8 +481,7 @@ namespace Fi2NG.Model
                 {
                     for (int i = 0; i < lstOuter.Count; i++)
                     {
-                        var pts = new CQFi2Points(lstOuter[i].X, lstOuter[i].Y, lstOuter[i].Z);
-                        outlist.Add(pts);
+                        outlist.Add(new CQFi2Points(lstOuter[i].X, lstOuter[i].Y, lstOuter[i].Z));
                     }
                 }
                 geomdef.OuterCurve = outlist;
