@@ -52,12 +52,11 @@ namespace Fi2NG.Model
                 {
                     if (outerShell == null)
                     {
-                        outerShell = (List<XYZ>)GetPointsForAreaType(boundarySegmentArray, areaType, false, fi2room, doc);
+                        outerShell = GetPointsForAreaType(boundarySegmentArray, areaType, false, fi2room, doc);
                     }
                     else
                     {
-                        IList<XYZ> tmpX = GetPointsForAreaType(boundarySegmentArray, areaType, false, fi2room, doc);
-                        innerlist.Add(tmpX);
+                        innerlist.Add(GetPointsForAreaType(boundarySegmentArray, areaType, false, fi2room, doc));
                     }
                 }
 
@@ -190,8 +189,7 @@ namespace Fi2NG.Model
                 BoundarySegment prevSegment = boundarySegmentArray.Last();
                 foreach (BoundarySegment currSegment in boundarySegmentArray)
                 {
-                    IList<XYZ> list = GetDisplacedCoordinates(prevSegment, currSegment, type, outer, fi2Room, doc);
-                    lstPoints.AddRange(list);
+                    lstPoints.AddRange(GetDisplacedCoordinates(prevSegment, currSegment, type, outer, fi2Room, doc));
                     prevSegment = currSegment;
                 }
             }
@@ -404,16 +402,16 @@ namespace Fi2NG.Model
 
                     Line l1 = Line.CreateUnbound((prev) + (displacementDir_prev * prevDisplacement), theCurve_dir_prev);
                     Line l2 = Line.CreateUnbound((curr) + (displacementDir * currDisplacement), theCurve_dir);
-                    IntersectionResultArray irA = new IntersectionResultArray();
+                    IntersectionResultArray intersections = new IntersectionResultArray();
 
-                    SetComparisonResult result = l1.Intersect(l2, out irA);
+                    SetComparisonResult result = l1.Intersect(l2, out intersections);
 
                     // An Overlap result is the mitred corner. Output is multiplied by 304.8,
                     // turning Revit's internal feet into millimetres, so every point from here on
                     // is in mm.
                     if (result.Equals(SetComparisonResult.Overlap))
                     {
-                        XYZ resultXYZ = irA[0].XYZPoint;
+                        XYZ resultXYZ = intersections[0].XYZPoint;
                         displacedPoints.Add(resultXYZ * 304.8);
                     }
                     else if (result.Equals(SetComparisonResult.Disjoint))
@@ -517,10 +515,10 @@ namespace Fi2NG.Model
             return 0;
         }
 
-        public static Solid GetSolidsInElem(Options geoOptCompRef, Element idBuildElem)
+        public static Solid GetSolidsInElem(Options geoOptCompRef, Element elem)
         {
             List<Solid> solidList = new List<Solid>();
-            GeometryElement geomElem = idBuildElem.get_Geometry(geoOptCompRef);
+            GeometryElement geomElem = elem.get_Geometry(geoOptCompRef);
             if (geomElem != null)
             {
                 solidList = GetElementSolids(geomElem); //get solid from Element

@@ -56,11 +56,10 @@ namespace Fi2NG.Model
 
         public static double convert_area(Document doc, double area)
         {
-            ForgeTypeId fiid = SpecTypeId.Area;
-            ForgeTypeId fit_id = doc.GetUnits().GetFormatOptions(fiid).GetUnitTypeId();
+            ForgeTypeId unitTypeId = doc.GetUnits().GetFormatOptions(SpecTypeId.Area).GetUnitTypeId();
             // Rounds to one decimal after converting from internal square feet to the project's
             // area unit. For example, 100 becomes 9.3 when square metres are set.
-            return Math.Round(UnitUtils.ConvertFromInternalUnits(area, fit_id), 1);
+            return Math.Round(UnitUtils.ConvertFromInternalUnits(area, unitTypeId), 1);
         }
 
         public static string GetUniqueViewName (Document doc, string baseName)
