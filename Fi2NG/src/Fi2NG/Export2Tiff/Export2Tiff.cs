@@ -162,7 +162,7 @@ namespace Fi2NG.Export2Tiff
                 }
             }
 
-            var matchingTaryTypePlanViewIds = new HashSet<ElementId>();
+            var sourcePlanViewIds = new HashSet<ElementId>();
 
             // Levels and phases are gathered independently across all three area types. So every
             // level is tried with every phase, and pairs with no plan are just skipped.
@@ -175,8 +175,8 @@ namespace Fi2NG.Export2Tiff
                     // most one source plan per pair.
                     foreach (var areatyp in floorPlanAreaTypes) // we need these in order
                     {
-                            var maatchingBtaPlan = GetMatchingViewPlan(viewFamilyTypes.First(t => t.Name == areatyp), levelId, phaseId);
-                            if (maatchingBtaPlan != null) { matchingTaryTypePlanViewIds.Add(maatchingBtaPlan.Id); break; }
+                            var matchingAreaPlan = GetMatchingViewPlan(viewFamilyTypes.First(t => t.Name == areatyp), levelId, phaseId);
+                            if (matchingAreaPlan != null) { sourcePlanViewIds.Add(matchingAreaPlan.Id); break; }
                     }
 
                 }
@@ -197,7 +197,7 @@ namespace Fi2NG.Export2Tiff
                 if (t.Start("Fi2NG - Create Tiff Plan Views") == TransactionStatus.Started)
                 {
                     var viewFamilyType = GetCreateFi2TiffFloorPlanType();
-                    foreach (var viewId in matchingTaryTypePlanViewIds)
+                    foreach (var viewId in sourcePlanViewIds)
                     {
                         var vw = doc.GetElement(viewId) as View;
                         // An existing Fi2TIFF view for the same level and phase is reused instead
@@ -225,10 +225,10 @@ namespace Fi2NG.Export2Tiff
                                 }
                             }
 
-                            var uniqueViewName = "Fi2TIFF " + tiffPlanView.GenLevel.Name;
+                            var baseViewName = "Fi2TIFF " + tiffPlanView.GenLevel.Name;
                             // Two source plans on the same level in different phases would produce
                             // the same base name. The name is therefore made unique.
-                            tiffPlanView.Name = Model.Utilities.GetUniqueViewName(doc, uniqueViewName);
+                            tiffPlanView.Name = Model.Utilities.GetUniqueViewName(doc, baseViewName);
 
                             tiffViews.Add(tiffPlanView);
                         }
