@@ -1,7 +1,3 @@
-#region
-#endregion
-
-
 namespace Fi2NG
 {
     /// <summary>
